@@ -1,0 +1,123 @@
+Namespace LanbeLor
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class SubmitOrderAsync
+    Inherits System.Windows.Forms.Form
+
+    'Form overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing AndAlso components IsNot Nothing Then
+            components.Dispose()
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me.Label1 = New System.Windows.Forms.Label()
+        Me.lblProgress1 = New System.Windows.Forms.Label()
+        Me.btnCancel = New System.Windows.Forms.Button()
+        Me.pgCompliance = New System.Windows.Forms.ProgressBar()
+        Me.bwCompliance = New System.ComponentModel.BackgroundWorker()
+        Me.lblProgress2 = New System.Windows.Forms.Label()
+        Me.Line3D1 = New EVT.Controls.Line3D()
+        Me.SuspendLayout()
+        '
+        'Label1
+        '
+        Me.Label1.AutoSize = True
+        Me.Label1.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Label1.Location = New System.Drawing.Point(104, 17)
+        Me.Label1.Name = "Label1"
+        Me.Label1.Size = New System.Drawing.Size(104, 16)
+        Me.Label1.TabIndex = 0
+        Me.Label1.Text = "Please Wait..."
+        '
+        'lblProgress1
+        '
+        Me.lblProgress1.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lblProgress1.Location = New System.Drawing.Point(23, 59)
+        Me.lblProgress1.Name = "lblProgress1"
+        Me.lblProgress1.Size = New System.Drawing.Size(297, 20)
+        Me.lblProgress1.TabIndex = 1
+        Me.lblProgress1.Text = "1. Submitting Transaction"
+        '
+        'btnCancel
+        '
+        Me.btnCancel.DialogResult = System.Windows.Forms.DialogResult.Cancel
+        Me.btnCancel.Location = New System.Drawing.Point(111, 158)
+        Me.btnCancel.Name = "btnCancel"
+        Me.btnCancel.Size = New System.Drawing.Size(107, 38)
+        Me.btnCancel.TabIndex = 2
+        Me.btnCancel.Text = "&Cancel"
+        Me.btnCancel.UseVisualStyleBackColor = True
+        '
+        'pgCompliance
+        '
+        Me.pgCompliance.Location = New System.Drawing.Point(28, 122)
+        Me.pgCompliance.MarqueeAnimationSpeed = 250
+        Me.pgCompliance.Name = "pgCompliance"
+        Me.pgCompliance.Size = New System.Drawing.Size(273, 25)
+        Me.pgCompliance.Style = System.Windows.Forms.ProgressBarStyle.Marquee
+        Me.pgCompliance.TabIndex = 3
+        '
+        'bwCompliance
+        '
+        Me.bwCompliance.WorkerReportsProgress = True
+        Me.bwCompliance.WorkerSupportsCancellation = True
+        '
+        'lblProgress2
+        '
+        Me.lblProgress2.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lblProgress2.Location = New System.Drawing.Point(23, 80)
+        Me.lblProgress2.Name = "lblProgress2"
+        Me.lblProgress2.Size = New System.Drawing.Size(297, 20)
+        Me.lblProgress2.TabIndex = 4
+        Me.lblProgress2.Text = "2. Validating Compliance"
+        '
+        'Line3D1
+        '
+        Me.Line3D1.Location = New System.Drawing.Point(15, 43)
+        Me.Line3D1.Name = "Line3D1"
+        Me.Line3D1.Size = New System.Drawing.Size(301, 11)
+        Me.Line3D1.TabIndex = 6
+        Me.Line3D1.Text = "Line3D1"
+        '
+        'SubmitOrderAsync
+        '
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(7.0!, 14.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.ClientSize = New System.Drawing.Size(330, 209)
+        Me.Controls.Add(Me.lblProgress2)
+        Me.Controls.Add(Me.pgCompliance)
+        Me.Controls.Add(Me.btnCancel)
+        Me.Controls.Add(Me.lblProgress1)
+        Me.Controls.Add(Me.Label1)
+        Me.Controls.Add(Me.Line3D1)
+        Me.Font = New System.Drawing.Font("Tahoma", 9.0!)
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
+        Me.MaximizeBox = False
+        Me.MinimizeBox = False
+        Me.Name = "SubmitOrderAsync"
+        Me.ShowInTaskbar = False
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
+        Me.Text = "EVTRetail"
+        Me.ResumeLayout(False)
+        Me.PerformLayout()
+
+    End Sub
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents lblProgress1 As System.Windows.Forms.Label
+    Friend WithEvents btnCancel As System.Windows.Forms.Button
+    Friend WithEvents pgCompliance As System.Windows.Forms.ProgressBar
+    Friend WithEvents bwCompliance As System.ComponentModel.BackgroundWorker
+    Friend WithEvents lblProgress2 As System.Windows.Forms.Label
+    Friend WithEvents Line3D1 As EVT.Controls.Line3D
+End Class
+End Namespace

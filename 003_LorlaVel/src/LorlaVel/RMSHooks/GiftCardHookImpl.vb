@@ -1,0 +1,13 @@
+Namespace LorlaVel.RMSHooks
+Public Class GiftCardHookImpl
+
+    ''' <summary>
+    ''' The session argument is never read; the result is always True.
+    ''' </summary>
+    Public Function Process(ByVal session As Object) As Boolean
+        Call HookUtils.SetFocusToRMS()
+        Return True
+    End Function
+End Class
+
+End Namespace
