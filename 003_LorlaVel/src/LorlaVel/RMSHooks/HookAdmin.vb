@@ -63,7 +63,7 @@ Public Class HookAdmin
     End Sub
 
     ''' <summary>
-    ''' A hook is matched by exact ObjectName. If none matches, a new subkey is created, named by
+    ''' A hook is matched by exact, non-empty ObjectName. If none matches, a new subkey is created, named by
     ''' hookNum padded to three digits; for example, 4 gives "004". The values are written in either
     ''' case.
     ''' </summary>
@@ -73,7 +73,7 @@ Public Class HookAdmin
         Dim hook As RegistryKey = Nothing
         For Each subKeyName As String In regKey.GetSubKeyNames()
             Dim subKey As RegistryKey = regKey.OpenSubKey(subKeyName, True)
-            If CStr(subKey.GetValue("ObjectName", "")) = ObjectName Then
+            If ObjectName <> "" AndAlso CStr(subKey.GetValue("ObjectName", "")) = ObjectName Then
                 hook = subKey
                 wasAdded = False
                 Exit For
@@ -109,8 +109,8 @@ Public Class HookAdmin
         index = 0
         ' Kept hooks are shifted down into the slots freed by removed ones. For example, with 000
         ' kept, 001 removed and 002 kept, 002 is copied into 001. Subkey names must be numeric for
-        ' CInt.
-        For Each subKeyName As String In hookKey.GetSubKeyNames()
+        ' CInt, and are taken in name order, which a file-backed registry does not keep.
+        For Each subKeyName As String In hookKey.GetSubKeyNames().OrderBy(Function(name) name)
             applicationKey = hookKey.OpenSubKey(subKeyName)
             objName = CStr(applicationKey.GetValue("ObjectName", ""))
 
@@ -132,8 +132,8 @@ Public Class HookAdmin
         ' Clamped so Count never goes below zero.
         hookKey.SetValue("Count", CStr(Math.Max(hooks, 0)))
 
-        ' Slots from index up to 029 get blank entries. Because ObjectName is empty, each call
-        ' reuses any subkey whose ObjectName is empty before creating slot index.
+        ' Slots from index up to 029 get blank entries. An empty ObjectName matches no subkey, so
+        ' each call blanks slot index itself.
         While index <= 29
             AddHook(hookKey, index, "", "", "0", "", "0")
             index = index + 1

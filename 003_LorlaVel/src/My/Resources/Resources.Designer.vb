@@ -1,6 +1,8 @@
 Option Strict On
 Option Explicit On
 
+Imports System
+
 Namespace My.Resources
     
     '''<summary>
@@ -8,6 +10,7 @@ Namespace My.Resources
     '''</summary>
     <Global.System.CodeDom.Compiler.GeneratedCodeAttribute("System.Resources.Tools.StronglyTypedResourceBuilder", "4.0.0.0"),  _
      Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+     Global.System.Runtime.CompilerServices.CompilerGeneratedAttribute(),  _
      Global.Microsoft.VisualBasic.HideModuleNameAttribute()>  _
     Friend Module Resources
         
@@ -100,6 +103,13 @@ Namespace My.Resources
             Get
                 Dim obj As Object = ResourceManager.GetObject("Discounts_Unchecked", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property GARLAVEX() As System.Drawing.Icon
+            Get
+                Dim obj As Object = ResourceManager.GetObject("GARLAVEX", resourceCulture)
+                Return CType(obj,System.Drawing.Icon)
             End Get
         End Property
         
