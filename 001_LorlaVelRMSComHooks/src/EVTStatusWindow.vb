@@ -2,7 +2,7 @@ Imports System.Runtime.InteropServices
 Imports System.Reflection
 
 ''' <summary>
-''' Status panel object that forwards every member by reflection to a single EVTStatusWindowImpl
+''' Status panel object that forwards every member by reflection to a single GARLAVEXStatusWindowImpl
 ''' built once per instance, so a CustomerId that is set persists across calls.
 ''' </summary>
 <ComVisible(True), Guid("047324A4-A2AA-4CDE-B9CF-79B16E35B5E1"), ProgId("LorlaVel.RMSComHooks.EVTStatusWindow")> _
@@ -19,7 +19,7 @@ Public Class EVTStatusWindow
     Public Sub New()
         ' Uses the implementation's public parameterless constructor; the type name is
         ' case-sensitive, and Nothing comes back if it is not found.
-        Me.statusImpl = RMSHookAssembly.GetHookAssembly.CreateInstance("LorlaVel.RMSHooks.EVTStatusWindowImpl")
+        Me.statusImpl = RMSHookAssembly.GetHookAssembly.CreateInstance("LorlaVel.RMSHooks.GARLAVEXStatusWindowImpl")
     End Sub
 
     Public Property CustomerId() As Integer

@@ -18,10 +18,9 @@ Public Class EmailRegistrationHookImpl
 
         If RMSHelpers.CheckForInvalidDbVersion() Then Return True
 
-        Using signupDialog As New QuickSignup(HookUtils.OrderProcessingService)
+        Using signupDialog As New EmailRegistration()
             signupDialog.AutoDisplay = False
             signupDialog.Customer = GetTransInfo.LoadedCustomer
-            signupDialog.CashierCode = Session.Cashier.Number
             Dim signupResult As DialogResult = RMSHelpers.DisplayDialog(signupDialog)
             ' Only Cancel returns False. Any other result raises CustomerChanged with the dialog's
             ' customer.
