@@ -1,0 +1,58 @@
+Imports System.Windows.Forms
+
+''' <summary>
+''' Answers the dialogs that a job opens, as the cashier would: each answer, in order, waits for the
+''' visible form that fits it and acts on it. Runs on the test's thread, inside the dialog's own loop.
+''' </summary>
+Public Class Cashier
+    Private Shared ReadOnly Answers As New List(Of Tuple(Of Func(Of Form, Boolean), Action(Of Form)))
+    Private Shared WithEvents Ticker As New Timer With {.Interval = 150}
+    ''' <summary>The text of each message box answered so far.</summary>
+    Public Shared ReadOnly Messages As New List(Of String)
+
+    Public Shared Sub Answer(Of T As Form)(ByVal act As Action(Of T))
+        Answers.Add(Tuple.Create(Of Func(Of Form, Boolean), Action(Of Form))(Function(f) TypeOf f Is T, Sub(f) act(DirectCast(f, T))))
+        Ticker.Start()
+    End Sub
+
+    ''' <summary>Presses a button of the next message box.</summary>
+    Public Shared Sub Press(ByVal button As String)
+        Answers.Add(Tuple.Create(Of Func(Of Form, Boolean), Action(Of Form))(
+            Function(f) f.GetType().Name = "MessageBoxForm",
+            Sub(f)
+                Messages.Add(CStr(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)))
+                Click(f, button)
+            End Sub))
+        Ticker.Start()
+    End Sub
+
+    ''' <summary>Clicks the button with that text anywhere on the form.</summary>
+    Public Shared Sub Click(ByVal parent As Control, ByVal text As String)
+        For Each c As Control In parent.Controls
+            If TypeOf c Is Button AndAlso c.Text.Replace("&", "") = text Then
+                DirectCast(c, Button).PerformClick()
+                Return
+            End If
+            Click(c, text)
+        Next
+    End Sub
+
+    ''' <summary>Answers not yet used; a test ends with none.</summary>
+    Public Shared Function Pending() As Integer
+        Dim count = Answers.Count
+        Answers.Clear()
+        Return count
+    End Function
+
+    Private Shared Sub Ticker_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles Ticker.Tick
+        If Answers.Count = 0 Then
+            Ticker.Stop()
+            Return
+        End If
+        Dim top = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Visible)
+        If top Is Nothing OrElse Not Answers(0).Item1(top) Then Return
+        Dim answer = Answers(0)
+        Answers.RemoveAt(0)
+        answer.Item2.Invoke(top)
+    End Sub
+End Class
