@@ -43,7 +43,7 @@ Namespace POS
     End Class
 
     Public Class Register
-        Public Property Number As Integer
+        Public Property Number As Integer = 1
         Public ReadOnly Property ID As Integer
             Get
                 Return Number
