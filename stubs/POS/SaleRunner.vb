@@ -40,7 +40,7 @@ Namespace POS
             ' Stands in for COM registration: the hook classes are found by ProgId in this assembly.
             Assembly.LoadFrom(Path.Combine(Path.GetDirectoryName(GetType(SaleRunner).Assembly.Location), "LorlaVel.RMSComHooks.dll"))
             Dim hooksKey = Registry.LocalMachine.OpenSubKey(Program.HooksKey)
-            For slot = 0 To CInt(hooksKey.GetValue("Count", "0")) - 1
+            For slot = 0 To If(hooksKey Is Nothing, 0, CInt(hooksKey.GetValue("Count", "0"))) - 1
                 Dim hook = hooksKey.OpenSubKey(slot.ToString("000"))
                 Dim progId = CStr(hook.GetValue("ObjectName"))
                 _hooks.Add(Tuple.Create(CInt(hook.GetValue("HookType")), progId, Create(progId)))
