@@ -15,6 +15,10 @@ Namespace LorlaVel.VSFramework.OrderProcessing
         None
     End Enum
 
+    Public Enum CouponEntities
+        Coupon
+    End Enum
+
     ''' <summary>Where a customer or a membership was signed up.</summary>
     <Flags>
     Public Enum SignupPoints
@@ -135,6 +139,37 @@ Namespace LorlaVel.VSFramework.OrderProcessing
             POSRetail
         End Enum
 
+        Public Property Id As Integer
+        ''' <summary>How strictly the order is checked for compliance (1 = the least the order may be lowered to).</summary>
+        Public Property ComplianceLevel As Integer
+    End Class
+
+    ''' <summary>Why an order failed its compliance check: one area (Target, Key, ErrorCode) or a list of issues.</summary>
+    Public Class ComplianceProblemReport
+        Public Property Message As String
+        Public Property Target As String
+        Public Property Key As String
+        Public Property ErrorCode As String
+        Public Property Issues As List(Of ComplianceIssue)
+    End Class
+
+    Public Class ComplianceIssue
+        Public Property ComplianceDescription As String
+        Public Property Description As String
+    End Class
+
+    Public Class DiscountRule
+        Public Property Id As Integer
+        Public Property Name As String
+    End Class
+
+    ''' <summary>A discount rule applied to an order.</summary>
+    Public Class OrderDiscount
+        Public Property Rule As DiscountRule
+    End Class
+
+    ''' <summary>A coupon applied to an order.</summary>
+    Public Class OrderCoupon
         Public Property Id As Integer
     End Class
 
