@@ -93,7 +93,7 @@ Namespace CentralService
         End Function
 
         ''' <summary>
-        ''' Stores a new customer (Id 0: next id, account number 1000 + id when none is given) or
+        ''' Stores a new customer (Id 0: next id, account number C and 1000 + id when none is given) or
         ''' replaces an existing one, keeping its memberships (they are saved on their own). An account
         ''' number another customer has, or an unknown id, is a problem.
         ''' </summary>
@@ -109,7 +109,7 @@ Namespace CentralService
             End If
             If existing Is Nothing Then
                 customer.Id = _data.Customers.Select(Function(c) c.Id).DefaultIfEmpty().Max() + 1
-                If String.IsNullOrEmpty(customer.AccountNumber) Then customer.AccountNumber = CStr(1000 + customer.Id)
+                If String.IsNullOrEmpty(customer.AccountNumber) Then customer.AccountNumber = "C" & (1000 + customer.Id)
                 customer.ClubMemberships = {}
                 customer.ProgramMemberships = {}
                 customer.GroupMemberships = {}
