@@ -1,6 +1,7 @@
 Imports LorlaVel.VSFramework.OrderProcessing
 Imports LorlaVel.VSFramework.Wrappers
 Imports LorlaVel.POSConnector
+Imports LorlaVel.POSConnector.Core
 Imports System.Text.RegularExpressions
 
 Namespace LorlaVel.RMSHooks

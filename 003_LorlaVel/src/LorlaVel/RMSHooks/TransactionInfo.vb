@@ -1,0 +1,20 @@
+Imports LorlaVel.VSFramework.OrderProcessing
+
+Namespace LorlaVel.RMSHooks
+''' <summary>
+''' What the hooks keep about the transaction in progress. One instance is shared by every hook
+''' object of the POS process (the COM shim creates a new hook object on each call); the
+''' InitializeTransaction hook replaces it at the start of each transaction.
+''' </summary>
+Public Class TransactionInfo
+    Public Property LoadedCustomer As Customer
+    Public Property RMSCustomerId As Integer
+    Public Property CurrentCoupons As New List(Of Coupon)
+    Public Property ShippingPrice As ShippingPrice
+    Public Property ShippingAddress As ShippingAddress
+    Public Property GiftCardTender As Boolean
+    Public Property LoyaltyTender As Boolean
+    Public Property GiftCardTransactionList As New List(Of GiftCardTransaction)
+    Public Property BlankHeader As Boolean
+End Class
+End Namespace
