@@ -10,8 +10,11 @@ Public Class Cashier
     ''' <summary>The text of each message box answered so far.</summary>
     Public Shared ReadOnly Messages As New List(Of String)
 
-    Public Shared Sub Answer(Of T As Form)(ByVal act As Action(Of T))
-        Answers.Add(Tuple.Create(Of Func(Of Form, Boolean), Action(Of Form))(Function(f) TypeOf f Is T, Sub(f) act(DirectCast(f, T))))
+    ''' <summary>Acts on the next form of type T once it is ready (when ready is given).</summary>
+    Public Shared Sub Answer(Of T As Form)(ByVal act As Action(Of T), Optional ByVal ready As Func(Of T, Boolean) = Nothing)
+        Answers.Add(Tuple.Create(Of Func(Of Form, Boolean), Action(Of Form))(
+            Function(f) TypeOf f Is T AndAlso (ready Is Nothing OrElse ready(DirectCast(f, T))),
+            Sub(f) act(DirectCast(f, T))))
         Ticker.Start()
     End Sub
 
@@ -26,12 +29,17 @@ Public Class Cashier
         Ticker.Start()
     End Sub
 
-    ''' <summary>Clicks the button with that text anywhere on the form.</summary>
+    ''' <summary>Clicks the button or toolbar button with that text anywhere on the form.</summary>
     Public Shared Sub Click(ByVal parent As Control, ByVal text As String)
         For Each c As Control In parent.Controls
             If TypeOf c Is Button AndAlso c.Text.Replace("&", "") = text Then
                 DirectCast(c, Button).PerformClick()
                 Return
+            End If
+            If TypeOf c Is ToolStrip Then
+                For Each item In DirectCast(c, ToolStrip).Items.OfType(Of ToolStripButton)().Where(Function(i) i.Text = text).ToList()
+                    item.PerformClick()
+                Next
             End If
             Click(c, text)
         Next
@@ -44,15 +52,29 @@ Public Class Cashier
         Return count
     End Function
 
+    ''' <summary>Watches from the start of a test: a dialog that no answer fits for 10 seconds is closed and counted.</summary>
+    Public Shared Sub Watch()
+        Unexpected.Clear()
+        Ticker.Start()
+    End Sub
+
+    ''' <summary>The captions of the dialogs closed because no answer fitted them.</summary>
+    Public Shared ReadOnly Unexpected As New List(Of String)
+    Private Shared _waitingSince As DateTime
+
     Private Shared Sub Ticker_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles Ticker.Tick
-        If Answers.Count = 0 Then
-            Ticker.Stop()
+        Dim top = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Visible)
+        If top Is Nothing OrElse Answers.Count = 0 OrElse Not Answers(0).Item1(top) Then
+            If top Is Nothing Then
+                _waitingSince = DateTime.Now
+            ElseIf DateTime.Now - _waitingSince > TimeSpan.FromSeconds(10) Then
+                Unexpected.Add(top.Text)
+                top.Close()
+            End If
             Return
         End If
-        Dim top = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Visible)
-        If top Is Nothing OrElse Not Answers(0).Item1(top) Then Return
         Dim answer = Answers(0)
         Answers.RemoveAt(0)
-        answer.Item2.Invoke(top)
+        top.BeginInvoke(answer.Item2, top) ' after this tick, so that a dialog it opens is answered too
     End Sub
 End Class
