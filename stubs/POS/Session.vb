@@ -171,6 +171,8 @@ Namespace POS
         ''' <summary>The item as the host's Item table holds it (ID, ItemLookupCode, Description, Price, Cost, Weight, Taxable, Quantity on hand).</summary>
         Public ReadOnly Property Item As RMSProduct
         Public ReadOnly Property QuantityPurchased As Decimal
+        ''' <summary>What a work order holds for later pick-up; the stand-in rings sales only, so 0.</summary>
+        Public ReadOnly Property QuantityOnOrder As Decimal
         Public ReadOnly Property Price As Decimal
         ''' <summary>The item's regular price.</summary>
         Public ReadOnly Property FullPrice As Decimal

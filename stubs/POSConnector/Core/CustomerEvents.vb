@@ -31,6 +31,18 @@ Namespace LorlaVel.POSConnector.Core
         Public Property ConnectorOnline As Boolean
     End Class
 
+    ''' <summary>The loyalty customer found for an RMS customer's account number, when exactly one is.</summary>
+    Public Class CustomerResolution
+        Public Enum ResolutionStatus
+            Unique
+            NotFound
+            JustifiedException
+        End Enum
+
+        Public Property Status As ResolutionStatus
+        Public Property Customer As Customer
+    End Class
+
     Public Delegate Sub CustomerChangedEventHandler(ByVal sender As Object, ByVal e As CustomerChangedEventArgs)
     Public Delegate Sub BeforeSelectCustomerEventHandler(ByVal sender As Object, ByVal e As BeforeSelectCustomerEventArgs)
     Public Delegate Sub ConfigurationChangedEventHandler(ByVal sender As Object, ByVal e As ConfigurationChangedEventArgs)

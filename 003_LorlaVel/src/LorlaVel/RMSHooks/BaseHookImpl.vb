@@ -3,6 +3,7 @@ Imports LorlaVel.POSConnector.RMS
 Imports LorlaVel.POSConnector.RMS.Configuration
 Imports LorlaVel.VSFramework.Data
 Imports LorlaVel.VSFramework.Logging
+Imports LorlaVel.VSFramework.OrderProcessing
 
 Namespace LorlaVel.RMSHooks
 ''' <summary>
@@ -88,6 +89,50 @@ Public Class BaseHookImpl
             Logger.LogException(LogCategory.Hook, ex, "IsDbVersionCurrent")
             Return False
         End Try
+    End Function
+
+    ''' <summary>The loyalty customer with the RMS customer's account number.</summary>
+    Protected Function ResolveCustomer(ByVal accountNumber As String) As CustomerResolution
+        Dim found = HookUtils.OrderProcessingService.LoadCustomerFromAccountNumber(accountNumber)
+        Return New CustomerResolution With {.Customer = found, .Status = If(found Is Nothing, CustomerResolution.ResolutionStatus.NotFound, CustomerResolution.ResolutionStatus.Unique)}
+    End Function
+
+    Protected Function GetChannel() As Order.Channels
+        Return Order.Channels.POSRetail
+    End Function
+
+    ''' <summary>A work order holds its lines on order rather than purchased.</summary>
+    Protected ReadOnly Property IsWorkOrder As Boolean
+        Get
+            For Each entry In Session.Transaction.Entries
+                If entry.QuantityOnOrder <> 0 Then Return True
+            Next
+            Return False
+        End Get
+    End Property
+
+    ''' <summary>Writes the shipping address on the transaction, in the loaded customer's name.</summary>
+    Protected Sub SetShipTo(ByVal customerId As Integer, ByVal address As ShippingAddress)
+        Dim shipTo = Session.Transaction.Shipping.Address
+        Dim customer = GetTransInfo().LoadedCustomer
+        If customer IsNot Nothing Then shipTo.Name = (customer.FirstName & " " & customer.LastName).Trim()
+        shipTo.StreetAddress = address.Address1
+        shipTo.StreetAddress2 = address.Address2
+        shipTo.City = address.City
+        shipTo.State = address.State
+        shipTo.Zip = If(String.IsNullOrEmpty(address.ZipPlus4), address.ZipCode, address.ZipCode & "-" & address.ZipPlus4)
+    End Sub
+
+    Protected Sub RemoveEntry(ByVal entry As Object)
+        Session.Transaction.Entries.Remove(entry)
+    End Sub
+
+    ''' <summary>The transaction's line for the item, added at that price when there is none; Nothing when RMS has no such item.</summary>
+    Protected Function CreateEntryIfNeeded(ByVal lookupCode As String, ByVal quantity As Decimal, ByVal price As Decimal) As Object
+        For Each entry In Session.Transaction.Entries
+            If String.Compare(CStr(entry.Item.ItemLookupCode).Trim(), lookupCode, StringComparison.OrdinalIgnoreCase) = 0 Then Return entry
+        Next
+        Return Session.Transaction.Entries.Add(lookupCode, quantity, price)
     End Function
 
     Protected Sub LogProcessTime(ByVal hookName As String, ByVal startTime As DateTime)

@@ -16,5 +16,10 @@ Public Class TransactionInfo
     Public Property LoyaltyTender As Boolean
     Public Property GiftCardTransactionList As New List(Of GiftCardTransaction)
     Public Property BlankHeader As Boolean
+    Public Property Channel As Order.Channels
+
+    Public Sub SetChannel(ByVal channel As Order.Channels)
+        Me.Channel = channel
+    End Sub
 End Class
 End Namespace
