@@ -43,6 +43,7 @@ Public Class CustomerJobTests
         StringAssert.Contains("StartPOS hook LorlaVel.RMSComHooks.StartPOSHook: True", sale.Output)
         StringAssert.Contains("InitializeTransaction hook LorlaVel.RMSComHooks.InitializeTransactionHook: True", sale.Output)
         Assert.That(CustomerView.Registered)
+        Assert.That(LorlaVel.POSConnector.RMS.RMSHelpers.CurrentDevice.StoreId, [Is].EqualTo(12))
         Assert.That(sale.Session.Transaction.Customer.AccountNumber, [Is].EqualTo("C1002"))
     End Sub
 

@@ -6,6 +6,9 @@ Namespace LorlaVel.POSConnector.RMS
         Public Const FullConnectorTitle As String = "lorlaVel POS Connector for RMS"
         Public Const ShortConnectorTitle As String = "lorlaVel POS Connector"
 
+        ''' <summary>This register as the central service knows it, from its registration (CustomerView.RegisterConnector).</summary>
+        Public Property CurrentDevice As VSFramework.OrderProcessing.Device
+
         ''' <summary>Set by the InitializeTransaction hook when the RMS database is too old for the hooks.</summary>
         Public Property HooksDisabledForDbVersion As Boolean
 

@@ -64,10 +64,17 @@ Namespace LorlaVel.POSConnector.Core
             End Get
         End Property
 
+        ''' <summary>The client (retailer) of the registered device, with its names for the loyalty balances.</summary>
+        Public Shared ReadOnly Property CurrentClient As Client
+            Get
+                Return RMS.RMSHelpers.CurrentDevice.Client
+            End Get
+        End Property
+
         ''' <summary>Registers this register with the central service; OK when it is online.</summary>
         Public Shared Function RegisterConnector(ByVal registerNumber As String) As DialogResult
             Try
-                GetOrderProcessingService().RegisterConnector(ConnectorSettings.Current.DeviceKey, CStr(registerNumber))
+                RMS.RMSHelpers.CurrentDevice = GetOrderProcessingService().RegisterConnector(ConnectorSettings.Current.DeviceKey, CStr(registerNumber))
                 _registered = True
                 Return DialogResult.OK
             Catch ex As Exception
