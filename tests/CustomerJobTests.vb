@@ -9,10 +9,11 @@ Imports LorlaVel.RMSHooks
 Public Class CustomerJobTests
     Private Const Cashier101 As String = "cashier 101 Alice Baker" & vbLf & "register 1" & vbLf
 
-    ''' <summary>Searches the open customer window for the text and selects the first customer found.</summary>
-    Private Shared Sub ChooseCustomer(ByVal search As String)
+    ''' <summary>Searches the open customer window for the text and selects the first customer found; look sees the window first.</summary>
+    Private Shared Sub ChooseCustomer(ByVal search As String, Optional ByVal look As Action(Of CustomerView) = Nothing)
         Cashier.Answer(Of CustomerView)(
             Sub(f)
+                If look IsNot Nothing Then look(f)
                 f.Controls.OfType(Of TextBox)().Single().Text = search
                 Cashier.Click(f, "Find")
                 Cashier.Click(f, "Select")
@@ -62,13 +63,7 @@ Public Class CustomerJobTests
     <Test>
     Public Sub CustomerViewShowsTheSalesCustomerAndSwitchesToTheChosenOne()
         Dim shown As String = Nothing
-        Cashier.Answer(Of CustomerView)(
-            Sub(f)
-                shown = String.Join(" ", f.Controls.OfType(Of Label)().Select(Function(l) l.Text))
-                f.Controls.OfType(Of TextBox)().Single().Text = "Smith"
-                Cashier.Click(f, "Find")
-                Cashier.Click(f, "Select")
-            End Sub)
+        ChooseCustomer("Smith", Sub(f) shown = String.Join(" ", f.Controls.OfType(Of Label)().Select(Function(l) l.Text)))
 
         Dim sale = HostSale.Run(Cashier101 & "customer C1001" & vbLf & "item 100-1001 1" & vbLf & "button Customer View")
 
