@@ -9,7 +9,7 @@ Namespace CentralService
     ''' JSON object with "Result" and the ByRef values by name; a refused request throws
     ''' ServiceFaultException (sent as HTTP 500).
     ''' </summary>
-    Public Class Service
+    Partial Public Class Service
         Private Const AllLists As CustomerEntities = CustomerEntities.ClubMemberships Or CustomerEntities.ProgramMemberships Or CustomerEntities.GroupMemberships
         Private ReadOnly _data As ServiceData
 
@@ -56,6 +56,8 @@ Namespace CentralService
                 Case "ReferenceEntityMgmt/GetAllCountries"
                     DeviceOf(args)
                     Return Result(_data.Countries.OrderBy(Function(c) c.Name), Nothing)
+                Case "OrderProcessing/ProcessGiftCard"
+                    Return Result(ProcessGiftCard(DirectCast(args("request"), JObject)), Nothing)
             End Select
             Throw New ServiceFaultException("No operation " & operation & ".")
         End Function

@@ -13,6 +13,7 @@ Namespace CentralService
         Public Property SubscriberGroups As New List(Of SubscriberGroup)
         Public Property States As New List(Of State)
         Public Property Countries As New List(Of Country)
+        Public Property GiftCards As New List(Of GiftCard)
 
         Public Shared Function Load(ByVal path As String) As ServiceData
             Return JsonConvert.DeserializeObject(Of ServiceData)(File.ReadAllText(path))

@@ -8,6 +8,8 @@ Namespace LorlaVel.VSFramework.Logging
         None
         [Error]
         Hook
+        ''' <summary>The connector's calls to the central service.</summary>
+        XPOC
     End Enum
 
     ''' <summary>Appends one line per entry (time, category, source, text) to POSConnector.log in the machine settings folder.</summary>

@@ -223,5 +223,8 @@ Namespace LorlaVel.VSFramework.OrderProcessing
         End Enum
 
         Public Property Action As Actions
+        Public Property Amount As Decimal
+        ''' <summary>The card, once known (GiftCardProcessing keeps the card it was carried out on).</summary>
+        Public Property CardNumber As String
     End Class
 End Namespace

@@ -88,6 +88,11 @@ Namespace LorlaVel.VSFramework.OrderProcessing
         Public Sub SaveSubscriberGroupMembershipAsync(ByVal membership As SubscriberGroupMembership, ByVal option1 As Boolean, ByVal option2 As Boolean, ByVal userState As Object)
             PostAsync("SaveSubscriberGroupMembership", New With {membership, option1, option2}, Sub(a, e, c) RaiseEvent SaveSubscriberGroupMembershipCompleted(Me, New SaveSubscriberGroupMembershipCompletedEventArgs(a, e, c, userState)))
         End Sub
+
+        ''' <summary>Carries out the request on the card; a request the card's data does not allow comes back with Success False and the reason in Message.</summary>
+        Public Function ProcessGiftCard(ByVal request As GiftCardRequest) As GiftCardResponse
+            Return Value(Of GiftCardResponse)(Post("ProcessGiftCard", New With {request}), "Result")
+        End Function
     End Class
 
     ''' <summary>The outcome of an ...Async call: Error, Cancelled, UserState, Result and the problems reported.</summary>

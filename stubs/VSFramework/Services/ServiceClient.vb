@@ -86,6 +86,17 @@ Namespace LorlaVel.VSFramework.Base.Services
 
     ''' <summary>The service refused the request (unknown device key, bad arguments); Message says why.</summary>
     Public Class ServiceFaultException
+        Inherits VSFApplicationException
+
+        Public Sub New(ByVal message As String)
+            MyBase.New(message)
+        End Sub
+    End Class
+End Namespace
+
+Namespace LorlaVel.VSFramework
+    ''' <summary>An error to show the user as it is, not to retry: Message says what went wrong.</summary>
+    Public Class VSFApplicationException
         Inherits Exception
 
         Public Sub New(ByVal message As String)
