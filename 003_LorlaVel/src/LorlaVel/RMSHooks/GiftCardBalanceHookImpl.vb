@@ -28,8 +28,8 @@ Public Class GiftCardBalanceHookImpl
                 Return True
             End If
 
-            Using f As New GiftForm
-                f.Operation = GiftForm.Operations.CheckBalance
+            Using f As New GiftCardForm
+                f.Action = GiftCardForm.GiftCardFormAction.CheckBalance
                 f.ShowDialog()
             End Using
 

@@ -3,6 +3,7 @@ Imports System.Drawing
 Imports LorlaVel.RMSHooks.POSC
 Imports LorlaVel.VSFramework.Helpers
 Imports LorlaVel.VSFramework
+Imports LorlaVel.VSFramework.OrderProcessing
 Imports System.Windows.Forms
 
 Namespace LorlaVel.RMSHooks
@@ -126,9 +127,9 @@ Public Class GiftCardForm
             Exit Sub
         End If
 
+        Dim amount As Double
         If Not Me.Action = GiftCardFormAction.CheckBalance Then
             'Check amount
-            Dim amount As Double
             ' An amount that does not parse, or is zero or negative, is rejected; balance checks
             ' need no amount.
             If Not Double.TryParse(txtAmount.Text, amount) OrElse amount <= 0 Then
@@ -136,6 +137,23 @@ Public Class GiftCardForm
                 Exit Sub
             End If
         End If
+
+        ' A swiped card sends its full raw capture, a typed card the text as entered.
+        Dim request As New GiftCardRequest(If(String.IsNullOrEmpty(cardCapture), txtCardNumber.Text, cardCapture))
+
+        Select Case Me.Action
+            Case GiftCardFormAction.Activate
+                request.Action = GiftCardAction.Activate
+            Case GiftCardFormAction.AddBalance
+                request.Action = GiftCardAction.Increment
+            Case GiftCardFormAction.CheckBalance
+                request.Action = GiftCardAction.Check
+            ' Redeem, void and return all take the amount off the card; only the labels differ.
+            Case GiftCardFormAction.Redeem, GiftCardFormAction.Void, GiftCardFormAction.ReturnCard
+                request.Action = GiftCardAction.Decrement
+        End Select
+        request.Amount = CDec(amount)
+        request.RegisterId = Me.RegisterId
 
         Me.lblProgress.Text = "Please wait..."
         Me.lblProgress.Visible = True
@@ -145,7 +163,10 @@ Public Class GiftCardForm
         Me.btnClear.Enabled = False
         Me.txtCardNumber.Enabled = False
         Me.txtAmount.Enabled = False
+        ' Stays disabled until RunWorkerCompleted, so that one request runs at a time.
         Me.btnOK.Enabled = False
+
+        GiftCardWorker.RunWorkerAsync(request)
     End Sub
 
     Private Sub Clear()
@@ -241,6 +262,108 @@ Public Class GiftCardForm
         End If
     End Sub
 
+    Private Sub GiftCardWorker_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles GiftCardWorker.DoWork
+        Dim backgroundWorker As System.ComponentModel.BackgroundWorker = DirectCast(sender, System.ComponentModel.BackgroundWorker)
+        Dim request As GiftCardRequest = CType(e.Argument, GiftCardRequest)
+        Dim cardService As OrderProcessingClient = HookUtils.GetOrderProcessingWebService()
+
+        Dim attempts As Integer = 1
+        ' Up to 3 attempts; the attempt number goes to ProgressChanged as the percentage. An error
+        ' the service reports is not retried.
+        While attempts <= 3
+            GiftCardWorker.ReportProgress(attempts)
+            Try
+                Dim result As GiftCardResponse = cardService.ProcessGiftCard(request)
+
+                ' A result that arrives after Cancel was pressed is dropped.
+                If backgroundWorker.CancellationPending Then
+                    e.Cancel = True
+                Else
+                    e.Result = result
+                End If
+                Exit While
+            Catch vex As VSFApplicationException
+                Throw
+            Catch ex As Exception
+                Logging.Logger.LogException(Logging.LogCategory.XPOC, ex, "GiftCard.ProcessGiftCard")
+
+                If attempts = 3 Then
+                    Throw New VSFApplicationException("An error has occurred while trying to process the gift card.  Please try again later." & Chr(13) _
+                                   & "If this problem persists, please contact techincal support for assistance.")
+                End If
+
+                If backgroundWorker.CancellationPending Then
+                    e.Cancel = True
+                    Exit While
+                End If
+            End Try
+
+            attempts += 1
+        End While
+    End Sub
+
+    Private Sub GiftCardWorker_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles GiftCardWorker.RunWorkerCompleted
+        Me.Cursor = Cursors.Default
+        lblProgress.Text = "Please wait..."
+        lblProgress.Visible = False
+        GiftCardProgress.Enabled = False
+        GiftCardProgress.Visible = False
+        btnClear.Enabled = True
+        txtCardNumber.Enabled = True
+        txtAmount.Enabled = True
+        btnOK.Enabled = True
+        btnCancel.Enabled = True
+
+        If e.Error IsNot Nothing Then
+            MessageBox.Show(e.Error.Message)
+        ElseIf e.Cancelled Then
+            If Not InTransaction Then
+                Me.DialogResult = Windows.Forms.DialogResult.Cancel
+            End If
+        Else
+            Dim result As GiftCardResponse = CType(e.Result, GiftCardResponse)
+
+            If result.Success Then
+                ' The answer carries the request's action. The balance shows in the amount box,
+                ' which a balance check hides until now.
+                If result.Action = GiftCardAction.Check Then
+                    lblAmount.Visible = True
+                    txtAmount.Visible = True
+                    txtAmount.Text = result.CardBalance.ToString("C")
+                Else
+                    MessageBox.Show(result.Message, "Gift Card Result", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                End If
+                ' Within a transaction the dialog returns OK once CardCount cards have succeeded;
+                ' a failed card is tried again on the same slot.
+                If InTransaction Then
+                    cardNum += 1
+                    If cardNum > CardCount Then
+                        DialogResult = Windows.Forms.DialogResult.OK
+                        Close()
+                        Return
+                    Else
+                        Clear()
+                    End If
+                End If
+            Else
+                MessageBox.Show(result.Message, "Gift Card Result", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            End If
+
+            ' The title shows the next slot, e.g. "(2 of 3)" after the first of three.
+            Select Case Action
+                Case GiftCardFormAction.Activate
+                    lblTitle.Text = String.Format("Activate Gift Cards ({0} of {1})", cardNum, CardCount)
+                Case GiftCardFormAction.ReturnCard
+                    lblTitle.Text = String.Format("Return Gift Cards ({0} of {1})", cardNum, CardCount)
+                Case GiftCardFormAction.Void
+                    lblTitle.Text = String.Format("Void Gift Cards ({0} of {1})", cardNum, CardCount)
+                Case GiftCardFormAction.AddBalance
+                    lblTitle.Text = String.Format("Add Balance to cards ({0} of {1})", cardNum, CardCount)
+            End Select
+
+            txtCardNumber.Focus()
+        End If
+    End Sub
 
     Private Sub GiftCardWorker_ProgressChanged(ByVal sender As Object, ByVal e As System.ComponentModel.ProgressChangedEventArgs) Handles GiftCardWorker.ProgressChanged
         ' ProgressPercentage carries an attempt number, not a percentage; the first attempt keeps

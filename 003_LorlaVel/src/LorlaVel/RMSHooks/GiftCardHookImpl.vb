@@ -5,7 +5,7 @@ Public Class GiftCardHookImpl
     ''' The session argument is never read; the result is always True.
     ''' </summary>
     Public Function Process(ByVal session As Object) As Boolean
-        Call HookUtils.SetFocusToRMS()
+        Call LorlaVel.POSConnector.RMS.RMSHelpers.SetFocusToRMS()
         Return True
     End Function
 End Class
