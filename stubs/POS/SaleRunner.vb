@@ -154,6 +154,10 @@ Namespace POS
                         EnsureTransaction()
                         Dim button = _buttons.FirstOrDefault(Function(b) String.Equals(b.Caption, rest, StringComparison.OrdinalIgnoreCase))
                         Dim progId = If(button Is Nothing, rest, button.Command)
+                        If button IsNot Nothing AndAlso button.Type = ButtonType.HyperLink Then
+                            _out.WriteLine("button {0}: the host opens {1} in a browser", button.Caption, button.Command)
+                            Continue For
+                        End If
                         Process("button " & progId, Create(progId))
                     Case "tender"
                         EnsureTransaction()

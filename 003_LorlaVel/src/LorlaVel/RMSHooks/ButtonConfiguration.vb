@@ -22,13 +22,14 @@ Public Class ButtonConfiguration
         For Each Item As RMSButton In buttons
 
             ' The command is lowercased so the matches below ignore case. A web command matches
-            ' only when it uses http or https and mentions lorlavel.com.
+            ' when it uses http or https and mentions lorlavel.com, or is RMSConfig's Director link.
             command = Item.Command.ToLower
             If command.Contains("evtretail") _
             Or command.Contains("lanbelor") _
             Or command.Contains("lorlavel.rmshooks") _
             Or command.Contains("lorlavel.rmscomhooks") _
-            Or ((command.Contains("http://") Or command.Contains("https://")) And command.Contains("lorlavel.com")) Then
+            Or ((command.Contains("http://") Or command.Contains("https://")) And command.Contains("lorlavel.com")) _
+            Or command = "https://director.example" Then
                 mapper.DeleteEntity(Item, False)
             End If
 

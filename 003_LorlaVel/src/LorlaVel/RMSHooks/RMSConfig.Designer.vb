@@ -34,6 +34,7 @@ Partial Class RMSConfig
 		Me.cbLoyaltyTender = New System.Windows.Forms.CheckBox()
 		Me.cbEmailRegistration = New System.Windows.Forms.CheckBox()
 		Me.Line3D1 = New LorlaVel.Controls.Line3D()
+		Me.btnAdvanced = New System.Windows.Forms.Button()
 		Me.SuspendLayout()
 		'
 		'ChkClearHooks
@@ -167,6 +168,15 @@ Partial Class RMSConfig
 		Me.Line3D1.TabIndex = 12
 		Me.Line3D1.Text = "Line3D1"
 		'
+		'btnAdvanced
+		'
+		Me.btnAdvanced.Location = New System.Drawing.Point(35, 200)
+		Me.btnAdvanced.Name = "btnAdvanced"
+		Me.btnAdvanced.Size = New System.Drawing.Size(75, 23)
+		Me.btnAdvanced.TabIndex = 21
+		Me.btnAdvanced.Text = "Advanced..."
+		Me.btnAdvanced.UseVisualStyleBackColor = True
+		'
 		'RMSConfig
 		'
 		Me.AcceptButton = Me.btnOK
@@ -187,6 +197,7 @@ Partial Class RMSConfig
 		Me.Controls.Add(Me.Label1)
 		Me.Controls.Add(Me.chkCustomWindow)
 		Me.Controls.Add(Me.Line3D1)
+		Me.Controls.Add(Me.btnAdvanced)
 		Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
 		Me.MaximizeBox = False
 		Me.MinimizeBox = False
@@ -211,5 +222,6 @@ Partial Class RMSConfig
     Friend WithEvents cbShipping As System.Windows.Forms.CheckBox
     Friend WithEvents cbLoyaltyTender As System.Windows.Forms.CheckBox
     Friend WithEvents cbEmailRegistration As System.Windows.Forms.CheckBox
+    Friend WithEvents btnAdvanced As System.Windows.Forms.Button
 End Class
 End Namespace

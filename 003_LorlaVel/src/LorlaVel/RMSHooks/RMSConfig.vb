@@ -25,9 +25,9 @@ Public Class RMSConfig
     Private Sub btnOK_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnOK.Click
         Dim appPath As String
         Dim config As ButtonConfiguration
-        ' Starts empty and collects only the ticked options, so an unticked option has its bit
-        ' cleared in the saved value.
-        Dim hooks As HookList = HookList.None
+        ' Keeps the loaded gift-card bit (no box sets it) and collects only the ticked options, so
+        ' an unticked option has its bit cleared in the saved value.
+        Dim hooks As HookList = InstalledHooks And HookList.GiftCards
 
         'Before we continue make sure they understand what they are doing!
         If Me.ChkClearHooks.Checked Then
@@ -55,7 +55,7 @@ Public Class RMSConfig
             ' replace them rather than stack on them.
             config.RemoveAllButtons()
         Else
-            config.RemoveGARLAVEXButtons()
+            config.RemoveEVTButtons()
         End If
 
         If Me.cbLorlaVelHooks.Checked Then
@@ -111,7 +111,7 @@ Public Class RMSConfig
         key.SetValue(RegValueHooks, CInt(hooks))
 
         'Remember gift card support.
-        HookUserSettings.Current.EnableGiftCardSupport = (InstalledHooks And LorlaVel.VSFramework.HookList.GiftCards) = LorlaVel.VSFramework.HookList.GiftCards
+        HookUserSettings.Current.EnableGiftCardSupport = (InstalledHooks And HookList.GiftCards) = HookList.GiftCards
         HookUserSettings.Current.Save()
 
         Me.DialogResult = Windows.Forms.DialogResult.OK
@@ -147,35 +147,35 @@ Public Class RMSConfig
 
 			' This default applies only when no Hooks value exists; a stored 0 leaves every box
 			' unticked.
-			Me.InstalledHooks = LorlaVel.VSFramework.HookList.Director Or LorlaVel.VSFramework.HookList.Discounting Or LorlaVel.VSFramework.HookList.CustomerView Or LorlaVel.VSFramework.HookList.GiftCards Or HookList.Shipping
+			Me.InstalledHooks = HookList.Director Or HookList.Discounting Or HookList.CustomerView Or HookList.GiftCards Or HookList.Shipping
 
 			If key.GetValue(RegValueHooks) IsNot Nothing Then
-				Me.InstalledHooks = CType(value, LorlaVel.VSFramework.HookList)
+				Me.InstalledHooks = CType(value, HookList)
 			End If
 
 			' Boxes start unticked in the designer and are only ever ticked here, never cleared.
 			' Any exception is swallowed below, which can leave some boxes set and others not.
-			If (Me.InstalledHooks And LorlaVel.VSFramework.HookList.Director) = LorlaVel.VSFramework.HookList.Director Then
+			If (Me.InstalledHooks And HookList.Director) = HookList.Director Then
 				Me.cbDirector.Checked = True
 			End If
 
-			If (Me.InstalledHooks And LorlaVel.VSFramework.HookList.CustomerView) = LorlaVel.VSFramework.HookList.CustomerView Then
+			If (Me.InstalledHooks And HookList.CustomerView) = HookList.CustomerView Then
 				Me.cbCustomerView.Checked = True
 			End If
 
-			If (Me.InstalledHooks And LorlaVel.VSFramework.HookList.Discounting) = LorlaVel.VSFramework.HookList.Discounting Then
+			If (Me.InstalledHooks And HookList.Discounting) = HookList.Discounting Then
 				Me.cbDiscounts.Checked = True
 			End If
 
-			If (Me.InstalledHooks And LorlaVel.VSFramework.HookList.Shipping) = LorlaVel.VSFramework.HookList.Shipping Then
+			If (Me.InstalledHooks And HookList.Shipping) = HookList.Shipping Then
 				Me.cbShipping.Checked = True
 			End If
 
-			If (Me.InstalledHooks And LorlaVel.VSFramework.HookList.LoyaltyTender) = LorlaVel.VSFramework.HookList.LoyaltyTender Then
+			If (Me.InstalledHooks And HookList.LoyaltyTender) = HookList.LoyaltyTender Then
 				Me.cbLoyaltyTender.Checked = True
 			End If
 
-			If (Me.InstalledHooks And LorlaVel.VSFramework.HookList.EmailRegistration) = LorlaVel.VSFramework.HookList.EmailRegistration Then
+			If (Me.InstalledHooks And HookList.EmailRegistration) = HookList.EmailRegistration Then
 				Me.cbEmailRegistration.Checked = True
 			End If
 		Catch
@@ -197,7 +197,7 @@ Public Class RMSConfig
 		End If
 	End Sub
 
-	Private Sub btnAdvanced_Click(sender As Object, e As EventArgs)
+	Private Sub btnAdvanced_Click(sender As Object, e As EventArgs) Handles btnAdvanced.Click
 		Dim settings As AdvancedRMSConfig = Nothing
 
 		Try
