@@ -55,6 +55,7 @@ Public Class Cashier
     ''' <summary>Watches from the start of a test: a dialog that no answer fits for 10 seconds is closed and counted.</summary>
     Public Shared Sub Watch()
         Unexpected.Clear()
+        _waitingSince = DateTime.Now
         Ticker.Start()
     End Sub
 
