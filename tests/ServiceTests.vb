@@ -29,6 +29,8 @@ Public Class CentralServiceStart
         settings.SetValue("DeviceKey", "HARBOR-STORE12-REG1")
         settings.SetValue("ServiceAddress", "http://127.0.0.1:" & Port & "/")
         settings.SetValue("LoyaltyCustomUrl", "http://127.0.0.1:" & Port & "/")
+        settings.SetValue("LoginDomain", "harbor")
+        settings.SetValue("DeviceAccessKey", "HARBOR-ACCESS-1")
         settings.Save()
         Dim info As New ProcessStartInfo("mono", """" & Path.Combine(Start.OutDir, "CentralService.exe") & """ " & Port)
         info.UseShellExecute = False

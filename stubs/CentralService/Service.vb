@@ -9,7 +9,7 @@ Namespace CentralService
     ''' JSON object with "Result" and the ByRef values by name; a refused request throws
     ''' ServiceFaultException (sent as HTTP 500).
     ''' </summary>
-    Public Class Service
+    Partial Public Class Service
         Private Const AllLists As CustomerEntities = CustomerEntities.ClubMemberships Or CustomerEntities.ProgramMemberships Or CustomerEntities.GroupMemberships
         Private ReadOnly _data As ServiceData
 
@@ -56,7 +56,20 @@ Namespace CentralService
                 Case "ReferenceEntityMgmt/GetAllCountries"
                     DeviceOf(args)
                     Return Result(_data.Countries.OrderBy(Function(c) c.Name), Nothing)
+                Case "OrderProcessing/LoadCouponFromBusinessKey"
+                    DeviceOf(args)
+                    Return Result(_data.Coupons.FirstOrDefault(Function(c) String.Equals(c.Code, args.Value(Of String)("code"), StringComparison.OrdinalIgnoreCase)), Nothing)
+                Case "OrderProcessing/GetAllActiveCouponsByChannel"
+                    DeviceOf(args)
+                    Return Result(_data.Coupons.Where(AddressOf IsActive), Nothing)
+                Case "OrderProcessing/GetAllActiveCoupons"
+                    Return Result(_data.Coupons.Where(AddressOf IsActive), Nothing)
+                Case "OrderProcessing/CalculateOrder"
+                    Return CalculateOrder(Of Order)(args)
+                Case "OrderProcessing/CalculateTransactionDiscounts"
+                    Return CalculateOrder(Of Transaction)(args)
             End Select
+            If operation.StartsWith("api/v4/") Then Return RestAnswer(operation, args)
             Throw New ServiceFaultException("No operation " & operation & ".")
         End Function
 

@@ -13,6 +13,8 @@ Namespace CentralService
         Public Property SubscriberGroups As New List(Of SubscriberGroup)
         Public Property States As New List(Of State)
         Public Property Countries As New List(Of Country)
+        Public Property Coupons As New List(Of Coupon)
+        Public Property DiscountRules As New List(Of DiscountRuleData)
 
         Public Shared Function Load(ByVal path As String) As ServiceData
             Return JsonConvert.DeserializeObject(Of ServiceData)(File.ReadAllText(path))

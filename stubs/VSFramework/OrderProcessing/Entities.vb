@@ -101,6 +101,8 @@ Namespace LorlaVel.VSFramework.OrderProcessing
         Public Property Id As Integer
         Public Property Name As String
         Public Property CustomerLabels As New CustomerLabels
+        ''' <summary>The client's name in the loyalty REST API's addresses (api/v4/{loginDomain}/...).</summary>
+        Public Property LoginDomain As String
     End Class
 
     Public Class CustomerLabels
@@ -112,6 +114,8 @@ Namespace LorlaVel.VSFramework.OrderProcessing
     Public Class Device
         Public Property Id As Integer
         Public Property DeviceKey As String
+        ''' <summary>The device's key to the loyalty REST API (api/v4/{loginDomain}/{accessKey}/...).</summary>
+        Public Property AccessKey As String
         Public Property ClientId As Integer
         Public Property StoreId As Integer
         Public Property RegisterNumber As String
@@ -142,6 +146,11 @@ Namespace LorlaVel.VSFramework.OrderProcessing
         Public Property Id As Integer
         ''' <summary>How strictly the order is checked for compliance (1 = the least the order may be lowered to).</summary>
         Public Property ComplianceLevel As Integer
+        ''' <summary>The loyalty customer (0: none).</summary>
+        Public Property CustomerId As Integer
+        Public Property Lines As New List(Of OrderLine)
+        ''' <summary>The order-level discount of the order, as calculated.</summary>
+        Public Property OrderDiscount As Decimal
     End Class
 
     ''' <summary>Why an order failed its compliance check: one area (Target, Key, ErrorCode) or a list of issues.</summary>
@@ -173,11 +182,19 @@ Namespace LorlaVel.VSFramework.OrderProcessing
         Public Property Id As Integer
     End Class
 
+    ''' <summary>What a calculation applied to an order: its discount rules and coupons.</summary>
     Public Class OrderInfo
+        Public Property Discounts As New List(Of OrderDiscount)
+        Public Property Coupons As New List(Of OrderCoupon)
     End Class
 
     ''' <summary>The service's copy of a POS transaction.</summary>
     Public Class Transaction
+        ''' <summary>The loyalty customer (0: none).</summary>
+        Public Property CustomerId As Integer
+        Public Property Lines As New List(Of OrderLine)
+        ''' <summary>The order-level discount of the transaction, as calculated.</summary>
+        Public Property OrderDiscount As Decimal
     End Class
 
     Public Class OrderLine

@@ -20,6 +20,7 @@ Namespace LorlaVel.VSFramework.OrderProcessing
         Public Event LoadCustomerCompleted As EventHandler(Of LoadCustomerCompletedEventArgs)
         Public Event LoadCustomerFromAccountNumberCompleted As EventHandler(Of LoadCustomerFromAccountNumberCompletedEventArgs)
         Public Event SaveSubscriberGroupMembershipCompleted As EventHandler(Of SaveSubscriberGroupMembershipCompletedEventArgs)
+        Public Event LoadCouponFromBusinessKeyCompleted As EventHandler(Of LoadCouponFromBusinessKeyCompletedEventArgs)
 
         ''' <summary>address: the service's base address, e.g. http://127.0.0.1:8731/</summary>
         Public Sub New(ByVal address As String)
@@ -88,6 +89,37 @@ Namespace LorlaVel.VSFramework.OrderProcessing
         Public Sub SaveSubscriberGroupMembershipAsync(ByVal membership As SubscriberGroupMembership, ByVal option1 As Boolean, ByVal option2 As Boolean, ByVal userState As Object)
             PostAsync("SaveSubscriberGroupMembership", New With {membership, option1, option2}, Sub(a, e, c) RaiseEvent SaveSubscriberGroupMembershipCompleted(Me, New SaveSubscriberGroupMembershipCompletedEventArgs(a, e, c, userState)))
         End Sub
+
+        ''' <summary>Result: the coupon with the code, whether active or not; Nothing when no coupon has it.</summary>
+        Public Sub LoadCouponFromBusinessKeyAsync(ByVal deviceKey As String, ByVal code As String, ByVal entities As Coupon.Entities)
+            PostAsync("LoadCouponFromBusinessKey", New With {deviceKey, code, entities}, Sub(a, e, c) RaiseEvent LoadCouponFromBusinessKeyCompleted(Me, New LoadCouponFromBusinessKeyCompletedEventArgs(a, e, c, Nothing)))
+        End Sub
+
+        ''' <summary>The coupons active today (Active, within their dates) for the channel.</summary>
+        Public Function GetAllActiveCouponsByChannel(ByVal deviceKey As String, ByVal channel As Order.Channels, ByVal entities As Coupon.Entities) As List(Of Coupon)
+            Return Value(Of List(Of Coupon))(Post("GetAllActiveCouponsByChannel", New With {deviceKey, channel, entities}), "Result")
+        End Function
+
+        ''' <summary>The coupons active today (the older call, without a device).</summary>
+        Public Function GetAllActiveCoupons(ByVal entities As CouponEntities) As Coupon()
+            Return Value(Of Coupon())(Post("GetAllActiveCoupons", New With {entities}), "Result")
+        End Function
+
+        ''' <summary>The order with its discounts calculated (each line's ProductDiscount, OrderDiscount); info lists what applied, problems the coupons that could not.</summary>
+        Public Function CalculateOrder(ByVal order As Order, ByVal couponCodes As String(), ByVal excludedDiscountIds As Integer(), ByRef info As OrderInfo, ByRef problems As ProblemReport()) As Order
+            Dim answer = Post("CalculateOrder", New With {order, couponCodes, excludedDiscountIds})
+            info = Value(Of OrderInfo)(answer, "info")
+            problems = Value(Of ProblemReport())(answer, "problems")
+            Return Value(Of Order)(answer, "Result")
+        End Function
+
+        ''' <summary>The transaction with its discounts calculated, as CalculateOrder does for an order.</summary>
+        Public Function CalculateTransactionDiscounts(ByVal trx As Transaction, ByVal couponCodes As String(), ByVal excludedDiscountIds As Integer(), ByRef info As OrderInfo, ByRef problems As ProblemReport()) As Transaction
+            Dim answer = Post("CalculateTransactionDiscounts", New With {.order = trx, couponCodes, excludedDiscountIds})
+            info = Value(Of OrderInfo)(answer, "info")
+            problems = Value(Of ProblemReport())(answer, "problems")
+            Return Value(Of Transaction)(answer, "Result")
+        End Function
     End Class
 
     ''' <summary>The outcome of an ...Async call: Error, Cancelled, UserState, Result and the problems reported.</summary>
@@ -151,6 +183,13 @@ Namespace LorlaVel.VSFramework.OrderProcessing
 
     Public Class SaveSubscriberGroupMembershipCompletedEventArgs
         Inherits ServiceCompletedEventArgs(Of SubscriberGroupMembership)
+        Public Sub New(ByVal answer As JObject, ByVal [error] As Exception, ByVal cancelled As Boolean, ByVal userState As Object)
+            MyBase.New(answer, [error], cancelled, userState)
+        End Sub
+    End Class
+
+    Public Class LoadCouponFromBusinessKeyCompletedEventArgs
+        Inherits ServiceCompletedEventArgs(Of Coupon)
         Public Sub New(ByVal answer As JObject, ByVal [error] As Exception, ByVal cancelled As Boolean, ByVal userState As Object)
             MyBase.New(answer, [error], cancelled, userState)
         End Sub

@@ -16,7 +16,7 @@ Public Class ApplyCouponHookImpl
             Return True
         End If
 
-        Using form As New RMS.Dialogs.ApplyCoupons
+        Using form As New ApplyCoupons
             form.CurrentCoupons = GetTransInfo.CurrentCoupons
             form.IsManager = RMS.RMSHelpers.CashierIsManager(New RMS.RMSWrappers.POSSession(Me.Session))
             If RMS.RMSHelpers.DisplayDialog(form) = DialogResult.OK Then

@@ -4,6 +4,7 @@ Imports LorlaVel.POSConnector.RMS.Configuration
 Imports LorlaVel.VSFramework.Data
 Imports LorlaVel.VSFramework.Logging
 Imports LorlaVel.VSFramework.OrderProcessing
+Imports LorlaVel.VSFramework.DTOs
 
 Namespace LorlaVel.RMSHooks
 ''' <summary>
@@ -37,6 +38,11 @@ Public Class BaseHookImpl
     Protected Function GetTransInfo() As TransactionInfo
         If _transInfo Is Nothing Then _transInfo = New TransactionInfo
         Return _transInfo
+    End Function
+
+    ''' <summary>The per-transaction state, for the forms that keep to it (HookUtils.CurrentCoupons).</summary>
+    Friend Shared Function CurrentTransInfo() As TransactionInfo
+        Return New BaseHookImpl().GetTransInfo()
     End Function
 
     Protected Sub InitializeTransInfo()
@@ -133,6 +139,19 @@ Public Class BaseHookImpl
             If String.Compare(CStr(entry.Item.ItemLookupCode).Trim(), lookupCode, StringComparison.OrdinalIgnoreCase) = 0 Then Return entry
         Next
         Return Session.Transaction.Entries.Add(lookupCode, quantity, price)
+    End Function
+
+    ''' <summary>The transaction as the loyalty calculator takes it: its lines, the loaded loyalty customer, the coupons and the excluded discounts given.</summary>
+    Protected Function GetCartRequest(ByVal coupons As List(Of Coupon), ByVal excludedDiscounts As List(Of CartDiscountDto)) As CartRequestDto
+        Dim cart As New CartRequestDto
+        If GetTransInfo().LoadedCustomer IsNot Nothing Then cart.CustomerId = GetTransInfo().LoadedCustomer.Id
+        For Each entry In Session.Transaction.Entries
+            cart.Lines.Add(New CartRequestLineDto With {.ProductCode = CStr(entry.Item.ItemLookupCode).Trim(), .ProductName = entry.Description,
+                                                        .Quantity = entry.QuantityPurchased, .Price = entry.Price, .Tax = entry.Tax})
+        Next
+        cart.CouponCodes.AddRange(coupons.Select(Function(c) c.Code))
+        cart.ExcludedDiscountCodes.AddRange(excludedDiscounts.Select(Function(d) d.Code))
+        Return cart
     End Function
 
     Protected Sub LogProcessTime(ByVal hookName As String, ByVal startTime As DateTime)

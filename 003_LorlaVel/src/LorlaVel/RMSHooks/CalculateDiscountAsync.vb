@@ -95,7 +95,7 @@ Public Class CalculateDiscountAsync
     Private Sub bwDiscount_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles bwDiscount.DoWork
         Dim bw As BackgroundWorker = DirectCast(sender, BackgroundWorker)
 
-        Dim orderProcessing As OrderProcessingWse
+        Dim orderProcessing As OrderProcessingClient
         Dim problemReports() As ProblemReport
 
         Try

@@ -1,6 +1,6 @@
 Imports LorlaVel.VSFramework
 Imports LorlaVel.VSFramework.OrderProcessing
-Imports LorlaVel.VSFramework.Wrappers
+Imports LorlaVel.VSFramework.Base.Wrappers
 
 Namespace LorlaVel.RMSHooks
 Public Class CouponSelectionForm

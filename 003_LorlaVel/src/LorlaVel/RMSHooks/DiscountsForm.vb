@@ -59,6 +59,9 @@ Public Class DiscountsForm
         End Set
     End Property
 
+    ''' <summary>The discounts the cashier excluded from the calculation; Exclude... rewrites it in place.</summary>
+    Public Property ExcludedDiscounts As List(Of CartDiscountDto)
+
     Private Sub bOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
 
     End Sub
@@ -189,7 +192,7 @@ Public Class DiscountsForm
     ''' leaves the list and this form as they were.
     ''' </summary>
     Private Sub btnApplyCoupon_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnApplyCoupon.Click
-        Using applyCouponsDialog As New LorlaVel.POSConnector.RMS.Dialogs.ApplyCoupons
+        Using applyCouponsDialog As New ApplyCoupons
 
             applyCouponsDialog.CurrentCoupons = _coupons
             applyCouponsDialog.IsManager = IsManager
@@ -216,6 +219,20 @@ Public Class DiscountsForm
 
         End Using
 
+    End Sub
+
+    ''' <summary>
+    ''' OK on the exclusions closes this form with Retry, so the caller can recalculate without them.
+    ''' </summary>
+    Private Sub btnExclude_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnExclude.Click
+        Using excludeDialog As New ExcludeDiscountsForm
+            excludeDialog.DiscountList = _calculatedCart.AppliedDiscounts
+            excludeDialog.ExcludedDiscountList = ExcludedDiscounts
+            If excludeDialog.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
+                Me.DialogResult = Windows.Forms.DialogResult.Retry
+                Me.Close()
+            End If
+        End Using
     End Sub
 
     ''' <summary>

@@ -36,6 +36,13 @@ Public Class HookUtils
 	Public Const FullConnectorTitle As String = "lorlaVel POS Connector for RMS"
 	Public Const ShortConnectorTitle As String = "lorlaVel POS Connector"
 
+    ''' <summary>The coupons of the transaction in progress (its TransactionInfo's list).</summary>
+    Public Shared ReadOnly Property CurrentCoupons As List(Of Coupon)
+        Get
+            Return BaseHookImpl.CurrentTransInfo().CurrentCoupons
+        End Get
+    End Property
+
     Public Shared Function GetOrderProcessingWebService() As OrderProcessingClient
         Return CustomerView.GetOrderProcessingService()
     End Function

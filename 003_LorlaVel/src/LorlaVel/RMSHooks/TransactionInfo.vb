@@ -17,6 +17,8 @@ Public Class TransactionInfo
     Public Property GiftCardTransactionList As New List(Of GiftCardTransaction)
     Public Property BlankHeader As Boolean
     Public Property Channel As Order.Channels
+    ''' <summary>The discounts the cashier excluded from the loyalty calculation.</summary>
+    Public Property ExcludedDiscounts As New List(Of LorlaVel.VSFramework.DTOs.CartDiscountDto)
 
     Public Sub SetChannel(ByVal channel As Order.Channels)
         Me.Channel = channel
