@@ -71,8 +71,6 @@ Public Class DiscountsForm
     ''' check read it without a null check.
     ''' </summary>
     Private Sub DiscountSummaryForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        ShowDiscounts()
-
         ' OK stays disabled while an order discount and a gift card sale are both in the cart, so
         ' the cashier must change coupons or cancel.
         If CheckForOrderDiscountsWithGiftCards() Then
@@ -81,6 +79,7 @@ Public Class DiscountsForm
             btnOK.Enabled = False
         End If
 
+        ShowDiscounts()
     End Sub
 
     ' This function is used with the Order Level Discount check as gift cards aren't valid
@@ -156,8 +155,8 @@ Public Class DiscountsForm
 
 
         ' With no coupons, automated processing accepts the result without showing anything, even
-        ' when discounts or loyalty apply. This runs during Load.
-        If _automatedProcessing AndAlso _calculatedCart.AppliedCoupons.Count = 0 Then
+        ' when discounts or loyalty apply, unless the gift card check disabled OK. This runs during Load.
+        If _automatedProcessing AndAlso _calculatedCart.AppliedCoupons.Count = 0 AndAlso btnOK.Enabled Then
             DialogResult = DialogResult.OK
             Close()
             Return

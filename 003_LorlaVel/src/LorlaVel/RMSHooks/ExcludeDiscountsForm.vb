@@ -80,14 +80,17 @@ Public Class ExcludeDiscountsForm
 
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
 
-        ' This clears the very list the caller passed in, so after OK it holds only the ticked
-        ' discounts; earlier exclusions not restored and ticked again are dropped.
+        ' This rewrites the very list the caller passed in: the earlier exclusions not restored,
+        ' then the ticked discounts.
         _excludedDiscounts.Clear()
+
+        For Each previousExclusion As CartDiscountWrapper In lbPreviousExclusions.Items
+            _excludedDiscounts.Add(previousExclusion.CartDiscount)
+        Next
 
         For Each checkedItem As CartDiscountWrapper In clbDiscounts.CheckedItems
 
-            ' After the clear, this only stops the same discount being added twice from the ticked
-            ' items.
+            ' This only stops the same discount being added twice.
             If Not checkedItem.IsWrapperInRuleList(_excludedDiscounts) Then
                 _excludedDiscounts.Add(checkedItem.CartDiscount)
             End If

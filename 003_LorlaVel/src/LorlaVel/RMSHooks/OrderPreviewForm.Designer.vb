@@ -32,7 +32,7 @@ Partial Class OrderPreviewForm
         Me.Discount = New System.Windows.Forms.DataGridViewTextBoxColumn()
         Me.OrderDiscount = New System.Windows.Forms.DataGridViewTextBoxColumn()
         Me.ExtendedPrice = New System.Windows.Forms.DataGridViewTextBoxColumn()
-        Me.Tax = New System.Windows.Forms.DataGridViewCheckBoxColumn()
+        Me.Tax = New System.Windows.Forms.DataGridViewTextBoxColumn()
         CType(Me.lbEntry, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.Panel1.SuspendLayout()
         Me.SuspendLayout()
@@ -199,6 +199,6 @@ Partial Class OrderPreviewForm
     Friend WithEvents Discount As DataGridViewTextBoxColumn
     Friend WithEvents OrderDiscount As DataGridViewTextBoxColumn
     Friend WithEvents ExtendedPrice As DataGridViewTextBoxColumn
-    Friend WithEvents Tax As DataGridViewCheckBoxColumn
+    Friend WithEvents Tax As DataGridViewTextBoxColumn
 End Class
 End Namespace
