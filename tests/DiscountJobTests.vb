@@ -87,11 +87,12 @@ Public Class DiscountJobTests
         ChooseJane()
         TypeCoupon("SAVE10")
         AcceptCoupons(1)
-        Dim subtotal As String = Nothing, afterExclude As String = Nothing, afterCoupons As String = Nothing, previous As String = Nothing
+        Dim subtotal As String = Nothing, tax As Object = Nothing, afterExclude As String = Nothing, afterCoupons As String = Nothing, previous As String = Nothing
         Cashier.Answer(Of DiscountsForm)(Sub(f) Cashier.Click(f, "Preview..."))
         Cashier.Answer(Of OrderPreviewForm)(
             Sub(f)
                 subtotal = Shown(f, "lblSubTotalAmount")
+                tax = DirectCast(f.Controls.Find("lbEntry", True).Single(), DataGridView).Rows(0).Cells("Tax").FormattedValue
                 Cashier.Click(f, "Close")
             End Sub)
         Cashier.Answer(Of DiscountsForm)(Sub(f) Cashier.Click(f, "Exclude..."))
@@ -132,6 +133,7 @@ Public Class DiscountJobTests
         HostSale.Run(JanesSale & "button LorlaVel.RMSComHooks.ApplyCouponHook" & vbLf & "button Calculate Discounts" & vbLf & "button Calculate Discounts")
 
         StringAssert.Contains("24.63", subtotal)
+        StringAssert.Contains("0.90", CStr(tax))
         StringAssert.Contains("MUG20", afterExclude)
         StringAssert.DoesNotContain("MEMBER5", afterExclude)
         StringAssert.Contains("No coupons have been applied", afterCoupons)
