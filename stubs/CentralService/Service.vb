@@ -9,7 +9,7 @@ Namespace CentralService
     ''' JSON object with "Result" and the ByRef values by name; a refused request throws
     ''' ServiceFaultException (sent as HTTP 500).
     ''' </summary>
-    Public Class Service
+    Partial Public Class Service
         Private Const AllLists As CustomerEntities = CustomerEntities.ClubMemberships Or CustomerEntities.ProgramMemberships Or CustomerEntities.GroupMemberships
         Private ReadOnly _data As ServiceData
 
@@ -56,6 +56,13 @@ Namespace CentralService
                 Case "ReferenceEntityMgmt/GetAllCountries"
                     DeviceOf(args)
                     Return Result(_data.Countries.OrderBy(Function(c) c.Name), Nothing)
+                Case "OrderProcessing/GetShippingAddresses"
+                    Return Result(_data.ShippingAddresses.Where(Function(a) a.CustomerId = args.Value(Of Integer)("customerId")), Nothing)
+                Case "OrderProcessing/SaveShippingAddress"
+                    Dim problems As New List(Of ProblemReport)
+                    Return Result(SaveShippingAddress(args("address").ToObject(Of ShippingAddress)(), problems), problems)
+                Case "OrderProcessing/GetShippingPrices"
+                    Return Result(ShippingPrices(args("address").ToObject(Of ShippingAddress)(), args("lines").ToObject(Of OrderLine())()), Nothing)
             End Select
             Throw New ServiceFaultException("No operation " & operation & ".")
         End Function

@@ -13,9 +13,20 @@ Namespace CentralService
         Public Property SubscriberGroups As New List(Of SubscriberGroup)
         Public Property States As New List(Of State)
         Public Property Countries As New List(Of Country)
+        Public Property ShippingAddresses As New List(Of ShippingAddress)
+        Public Property CarrierServices As New List(Of CarrierService)
 
         Public Shared Function Load(ByVal path As String) As ServiceData
             Return JsonConvert.DeserializeObject(Of ServiceData)(File.ReadAllText(path))
         End Function
+    End Class
+
+    ''' <summary>A carrier's service and its rates: a base charge, a charge per pound, and a charge per destination state (the states it ships to).</summary>
+    Public Class CarrierService
+        Public Property Carrier As String
+        Public Property Name As String
+        Public Property BaseCharge As Decimal
+        Public Property ChargePerPound As Decimal
+        Public Property StateCharges As New Dictionary(Of String, Decimal)
     End Class
 End Namespace

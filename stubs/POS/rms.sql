@@ -71,8 +71,8 @@ INSERT INTO Item (ItemLookupCode, Description, Price, Cost, Weight, Taxable, Qua
     ('100-1001', 'Coffee Mug', 8.99, 3.10, 0.8, 1, 40),
     ('100-2002', 'T-Shirt', 19.99, 7.25, 0.4, 1, 25),
     ('100-3003', 'Gift Wrap', 2.50, 0.40, 0.1, 0, 100),
-    ('EVTSHIPSERVICE', 'Shipping', 0, 0, 0, 0, 0),
-    ('EVTSHIPTAX', 'Shipping Tax', 0, 0, 0, 0, 0);
+    ('SHIPPING', 'Shipping', 0, 0, 0, 0, 0),
+    ('SHIPPINGTAX', 'Shipping Tax', 0, 0, 0, 0, 0);
 INSERT INTO POSButton (SequenceNumber, Caption, Command, Type, ImagePath) VALUES
     (0, 'Customer View', 'LorlaVel.RMSComHooks.POSConnectorHook', 0, NULL),
     (1, 'Calculate Discounts', 'LorlaVel.RMSComHooks.CalculateDiscountsHook', 0, NULL),
@@ -81,4 +81,5 @@ INSERT INTO POSButton (SequenceNumber, Caption, Command, Type, ImagePath) VALUES
     (4, 'Loyalty Tender', 'LorlaVel.RMSComHooks.LoyaltyTenderHook', 0, NULL);
 INSERT INTO Customer (AccountNumber, FirstName, LastName, CustomText1, CustomNumber1, CustomDate1) VALUES
     ('C1001', 'Jane', 'Doe', 'Gold', 2, '2019-05-01'),
-    ('C1002', 'John', 'Smith', NULL, 0, NULL);
+    ('C1002', 'John', 'Smith', NULL, 0, NULL),
+    ('C1003', 'Maria', 'Garcia', NULL, 0, NULL);

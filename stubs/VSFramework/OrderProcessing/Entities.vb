@@ -198,6 +198,11 @@ Namespace LorlaVel.VSFramework.OrderProcessing
         Public Property State As String
         Public Property ZipCode As String
         Public Property ZipPlus4 As String
+        ''' <summary>0 until the service has saved the address.</summary>
+        Public Property Id As Integer
+        Public Property CustomerId As Integer
+        ''' <summary>The customer's default ship-to address.</summary>
+        Public Property IsPrimary As Boolean
     End Class
 
     Public Class ShippingCarrier

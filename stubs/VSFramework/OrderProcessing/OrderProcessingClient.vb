@@ -88,6 +88,25 @@ Namespace LorlaVel.VSFramework.OrderProcessing
         Public Sub SaveSubscriberGroupMembershipAsync(ByVal membership As SubscriberGroupMembership, ByVal option1 As Boolean, ByVal option2 As Boolean, ByVal userState As Object)
             PostAsync("SaveSubscriberGroupMembership", New With {membership, option1, option2}, Sub(a, e, c) RaiseEvent SaveSubscriberGroupMembershipCompleted(Me, New SaveSubscriberGroupMembershipCompletedEventArgs(a, e, c, userState)))
         End Sub
+
+        Public Event GetShippingAddressesCompleted As EventHandler(Of GetShippingAddressesCompletedEventArgs)
+
+        ''' <summary>Result: the customer's ship-to addresses.</summary>
+        Public Sub GetShippingAddressesAsync(ByVal customerId As Integer, ByVal userState As Object)
+            PostAsync("GetShippingAddresses", New With {customerId}, Sub(a, e, c) RaiseEvent GetShippingAddressesCompleted(Me, New GetShippingAddressesCompletedEventArgs(a, e, c, userState)))
+        End Sub
+
+        ''' <summary>Saves a new (Id 0) or existing ship-to address of a customer; Nothing with problems filled when it cannot.</summary>
+        Public Function SaveShippingAddress(ByVal address As ShippingAddress, ByVal option1 As Boolean, ByVal option2 As Boolean, ByRef problems As ProblemReport()) As ShippingAddress
+            Dim answer = Post("SaveShippingAddress", New With {address, option1, option2})
+            problems = Value(Of ProblemReport())(answer, "problems")
+            Return Value(Of ShippingAddress)(answer, "Result")
+        End Function
+
+        ''' <summary>What each carrier service that ships to the address charges for the lines, cheapest first.</summary>
+        Public Function GetShippingPrices(ByVal address As ShippingAddress, ByVal lines As OrderLine()) As ShippingPrice()
+            Return Value(Of ShippingPrice())(Post("GetShippingPrices", New With {address, lines}), "Result")
+        End Function
     End Class
 
     ''' <summary>The outcome of an ...Async call: Error, Cancelled, UserState, Result and the problems reported.</summary>
@@ -151,6 +170,13 @@ Namespace LorlaVel.VSFramework.OrderProcessing
 
     Public Class SaveSubscriberGroupMembershipCompletedEventArgs
         Inherits ServiceCompletedEventArgs(Of SubscriberGroupMembership)
+        Public Sub New(ByVal answer As JObject, ByVal [error] As Exception, ByVal cancelled As Boolean, ByVal userState As Object)
+            MyBase.New(answer, [error], cancelled, userState)
+        End Sub
+    End Class
+
+    Public Class GetShippingAddressesCompletedEventArgs
+        Inherits ServiceCompletedEventArgs(Of ShippingAddress())
         Public Sub New(ByVal answer As JObject, ByVal [error] As Exception, ByVal cancelled As Boolean, ByVal userState As Object)
             MyBase.New(answer, [error], cancelled, userState)
         End Sub
