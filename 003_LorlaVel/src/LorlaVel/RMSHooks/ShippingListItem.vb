@@ -1,11 +1,19 @@
+Imports LorlaVel.VSFramework.OrderProcessing
 Namespace LorlaVel.RMSHooks
 Public Class ShippingListItem
     Private _item As Object
     ''' <summary>
-    ''' ToString returns Nothing rather than any text from Item.
+    ''' "Address1 City, State Zip"; an empty item means a new address is to be entered.
     ''' </summary>
     Public Overrides Function ToString() As String
-        Return Nothing
+        If _item Is Nothing Then Return "<New Shipping Address>"
+        If TypeOf (_item) Is ShippingAddress Then
+            Dim a As ShippingAddress = CType(_item, ShippingAddress)
+            Return String.Format("{0} {1}, {2} {3}", a.Address1, a.City, a.State, a.ZipCode)
+        End If
+
+        ' A non-address item shows as an empty string.
+        Return ""
     End Function
     Public Property Item() As Object
         Get
