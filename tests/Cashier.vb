@@ -61,13 +61,15 @@ Public Class Cashier
     ''' <summary>The captions of the dialogs closed because no answer fitted them.</summary>
     Public Shared ReadOnly Unexpected As New List(Of String)
     Private Shared _waitingSince As DateTime
+    Private Shared _waitingFor As Form
 
     Private Shared Sub Ticker_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles Ticker.Tick
         Dim top = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Visible)
         If top Is Nothing OrElse Answers.Count = 0 OrElse Not Answers(0).Item1(top) Then
-            If top Is Nothing Then
+            If top IsNot _waitingFor Then
+                _waitingFor = top
                 _waitingSince = DateTime.Now
-            ElseIf DateTime.Now - _waitingSince > TimeSpan.FromSeconds(10) Then
+            ElseIf top IsNot Nothing AndAlso DateTime.Now - _waitingSince > TimeSpan.FromSeconds(10) Then
                 Unexpected.Add(top.Text)
                 top.Close()
             End If
