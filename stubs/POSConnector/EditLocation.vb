@@ -17,6 +17,7 @@ Namespace LorlaVel.Controls
         Public Sub New()
             Text = "Shipping Address"
             FormBorderStyle = FormBorderStyle.FixedDialog
+            StartPosition = FormStartPosition.CenterParent
             ClientSize = New Size(370, 230)
             For i = 0 To Fields.GetLength(0) - 1
                 Dim label As New Label With {.Text = Fields(i, 1)}
