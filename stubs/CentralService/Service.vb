@@ -70,6 +70,13 @@ Namespace CentralService
                     Return CalculateOrder(Of Order)(args)
                 Case "OrderProcessing/CalculateTransactionDiscounts"
                     Return CalculateOrder(Of Transaction)(args)
+                Case "OrderProcessing/GetShippingAddresses"
+                    Return Result(_data.ShippingAddresses.Where(Function(a) a.CustomerId = args.Value(Of Integer)("customerId")), Nothing)
+                Case "OrderProcessing/SaveShippingAddress"
+                    Dim problems As New List(Of ProblemReport)
+                    Return Result(SaveShippingAddress(args("address").ToObject(Of ShippingAddress)(), problems), problems)
+                Case "OrderProcessing/GetShippingPrices"
+                    Return Result(ShippingPrices(args("address").ToObject(Of ShippingAddress)(), args("lines").ToObject(Of OrderLine())()), Nothing)
             End Select
             If operation.StartsWith("api/v4/") Then Return RestAnswer(operation, args)
             Throw New ServiceFaultException("No operation " & operation & ".")
