@@ -10,7 +10,7 @@ Public Class CustomerJobTests
     Private Const Cashier101 As String = "cashier 101 Alice Baker" & vbLf & "register 1" & vbLf
 
     ''' <summary>Searches the open customer window for the text and selects the first customer found; look sees the window first.</summary>
-    Private Shared Sub ChooseCustomer(ByVal search As String, Optional ByVal look As Action(Of CustomerView) = Nothing)
+    Friend Shared Sub ChooseCustomer(ByVal search As String, Optional ByVal look As Action(Of CustomerView) = Nothing)
         Cashier.Answer(Of CustomerView)(
             Sub(f)
                 If look IsNot Nothing Then look(f)

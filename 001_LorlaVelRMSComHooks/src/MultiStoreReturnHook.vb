@@ -9,10 +9,9 @@ Public Class MultiStoreReturnHook
 
         Dim constructorParams As Object() = {session}
 
-        ' Unlike most hooks, this implementation comes from the connector library,
-        ' POSConnector.RMS.dll, under its HookProcessing namespace, not from RMSHooks.dll.
-        Dim hookImplInstance = RMSHookAssembly.GetConnectorAssembly.CreateInstance( _
-                "LorlaVel.POSConnector.RMS.HookProcessing.MultiStoreReturnHookImpl", False, _
+        ' The implementation is the hooks' own, in RMSHooks.dll.
+        Dim hookImplInstance = RMSHookAssembly.GetHookAssembly.CreateInstance( _
+                "LorlaVel.RMSHooks.MultiStoreReturnHookImpl", False, _
                 BindingFlags.CreateInstance, Nothing, constructorParams, Nothing, Nothing)
 
         Return hookImplInstance.Process()

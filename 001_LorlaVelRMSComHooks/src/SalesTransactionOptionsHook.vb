@@ -8,8 +8,8 @@ Public Class SalesTransactionOptionsHook
 
         Dim constructorParams As Object() = {session}
 
-        ' Resolved from the connector library, POSConnector.RMS.dll, like
-        ' MultiStoreReturnHook; a wrong type name yields Nothing instead of an exception here.
+        ' Resolved from the connector library, POSConnector.RMS.dll; a wrong type name yields
+        ' Nothing instead of an exception here.
         Dim hookImplInstance = RMSHookAssembly.GetConnectorAssembly.CreateInstance( _
                 "LorlaVel.POSConnector.RMS.HookProcessing.SalesTransactionOptionsHookImpl", False, _
                 BindingFlags.CreateInstance, Nothing, constructorParams, Nothing, Nothing)

@@ -9,7 +9,7 @@ Namespace CentralService
     ''' JSON object with "Result" and the ByRef values by name; a refused request throws
     ''' ServiceFaultException (sent as HTTP 500).
     ''' </summary>
-    Public Class Service
+    Partial Public Class Service
         Private Const AllLists As CustomerEntities = CustomerEntities.ClubMemberships Or CustomerEntities.ProgramMemberships Or CustomerEntities.GroupMemberships
         Private ReadOnly _data As ServiceData
 
@@ -56,6 +56,11 @@ Namespace CentralService
                 Case "ReferenceEntityMgmt/GetAllCountries"
                     DeviceOf(args)
                     Return Result(_data.Countries.OrderBy(Function(c) c.Name), Nothing)
+                Case "OrderProcessing/RecordVisit"
+                    DeviceOf(args)
+                    Return Result(View(RecordVisit(args.Value(Of Integer)("customerId")), AllLists), Nothing)
+                Case "OrderProcessing/LoadTransaction"
+                    Return Result(_data.Transactions.FirstOrDefault(Function(t) t.StoreId = args.Value(Of Integer)("storeId") AndAlso t.TransactionNumber = args.Value(Of Integer)("transactionNumber")), Nothing)
             End Select
             Throw New ServiceFaultException("No operation " & operation & ".")
         End Function

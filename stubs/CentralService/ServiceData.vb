@@ -13,6 +13,8 @@ Namespace CentralService
         Public Property SubscriberGroups As New List(Of SubscriberGroup)
         Public Property States As New List(Of State)
         Public Property Countries As New List(Of Country)
+        ''' <summary>The sales of the chain's stores.</summary>
+        Public Property Transactions As New List(Of Transaction)
 
         Public Shared Function Load(ByVal path As String) As ServiceData
             Return JsonConvert.DeserializeObject(Of ServiceData)(File.ReadAllText(path))

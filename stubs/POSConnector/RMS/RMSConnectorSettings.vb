@@ -38,10 +38,13 @@ Namespace LorlaVel.POSConnector.RMS.Configuration
         End Property
 
         ''' <summary>Open the customer search at the start of each transaction.</summary>
-        Public ReadOnly Property ShowPOSConnectorOnInitializeTransaction As Boolean
+        Public Property ShowPOSConnectorOnInitializeTransaction As Boolean
             Get
                 Return GetValue("ShowPOSConnectorOnInitializeTransaction", False)
             End Get
+            Set(ByVal value As Boolean)
+                SetValue("ShowPOSConnectorOnInitializeTransaction", value)
+            End Set
         End Property
 
         ''' <summary>RMS item that carries the shipping charge.</summary>

@@ -14,5 +14,12 @@ Namespace LorlaVel.POSConnector.RMS.RMSWrappers
                 Return _session.Cashier
             End Get
         End Property
+
+        ''' <summary>The host's transaction in progress.</summary>
+        Public ReadOnly Property Transaction As Object
+            Get
+                Return _session.Transaction
+            End Get
+        End Property
     End Class
 End Namespace

@@ -47,6 +47,9 @@ Namespace LorlaVel.VSFramework.OrderProcessing
         Public Property ClubMemberships As ClubMembership() = {}
         Public Property ProgramMemberships As LoyaltyProgramMembership() = {}
         Public Property GroupMemberships As SubscriberGroupMembership() = {}
+        ''' <summary>The visits the stores recorded: how many, and the last one's time.</summary>
+        Public Property Visits As Integer
+        Public Property LastVisit As Date
     End Class
 
     Public Class Club
@@ -178,6 +181,9 @@ Namespace LorlaVel.VSFramework.OrderProcessing
 
     ''' <summary>The service's copy of a POS transaction.</summary>
     Public Class Transaction
+        Public Property StoreId As Integer
+        Public Property TransactionNumber As Integer
+        Public Property Lines As New List(Of OrderLine)
     End Class
 
     Public Class OrderLine

@@ -88,6 +88,16 @@ Namespace LorlaVel.VSFramework.OrderProcessing
         Public Sub SaveSubscriberGroupMembershipAsync(ByVal membership As SubscriberGroupMembership, ByVal option1 As Boolean, ByVal option2 As Boolean, ByVal userState As Object)
             PostAsync("SaveSubscriberGroupMembership", New With {membership, option1, option2}, Sub(a, e, c) RaiseEvent SaveSubscriberGroupMembershipCompleted(Me, New SaveSubscriberGroupMembershipCompletedEventArgs(a, e, c, userState)))
         End Sub
+
+        ''' <summary>Counts a visit of the customer, from the register with the device key; returns the customer. An unknown customer throws ServiceFaultException.</summary>
+        Public Function RecordVisit(ByVal deviceKey As String, ByVal customerId As Integer) As Customer
+            Return Value(Of Customer)(Post("RecordVisit", New With {deviceKey, customerId}), "Result")
+        End Function
+
+        ''' <summary>The sale with that number at that store, or Nothing.</summary>
+        Public Function LoadTransaction(ByVal storeId As Integer, ByVal transactionNumber As Integer) As Transaction
+            Return Value(Of Transaction)(Post("LoadTransaction", New With {storeId, transactionNumber}), "Result")
+        End Function
     End Class
 
     ''' <summary>The outcome of an ...Async call: Error, Cancelled, UserState, Result and the problems reported.</summary>

@@ -12,6 +12,8 @@ Namespace LorlaVel.VSFramework.Base.Services
         Function LoadCustomer(ByVal customerId As Integer) As Customer
         ''' <summary>The customers whose account number, name, e-mail address or phone number contains the text.</summary>
         Function FindCustomers(ByVal searchText As String) As Customer()
+        ''' <summary>The sale with that number at that store (any store of the chain), or Nothing.</summary>
+        Function LoadTransaction(ByVal storeId As Integer, ByVal transactionNumber As Integer) As Transaction
     End Interface
 
     ''' <summary>Makes each call on a client from the factory (the client is created at the first call).</summary>
@@ -35,6 +37,10 @@ Namespace LorlaVel.VSFramework.Base.Services
 
         Public Function FindCustomers(ByVal searchText As String) As Customer() Implements IOrderProcessingService.FindCustomers
             Return _client.Value.FindCustomers(searchText, AllEntities)
+        End Function
+
+        Public Function LoadTransaction(ByVal storeId As Integer, ByVal transactionNumber As Integer) As Transaction Implements IOrderProcessingService.LoadTransaction
+            Return _client.Value.LoadTransaction(storeId, transactionNumber)
         End Function
     End Class
 End Namespace

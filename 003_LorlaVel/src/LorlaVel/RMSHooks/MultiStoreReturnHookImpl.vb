@@ -9,9 +9,8 @@ Public Class MultiStoreReturnHookImpl
 
     Public Function Process() As Boolean
         Try
-            ' Using disposes the dialog once it closes. A Session that is not a POSSession throws
-            ' here and is reported by the catch below.
-            Using MultiStoreReturn As New MultiStoreReturn(HookUtils.OrderProcessingService, DirectCast(Me.Session, POSConnector.RMS.RMSWrappers.POSSession))
+            ' Using disposes the dialog once it closes.
+            Using MultiStoreReturn As New MultiStoreReturn(HookUtils.OrderProcessingService, New POSConnector.RMS.RMSWrappers.POSSession(Me.Session))
                 RMSHelpers.DisplayDialog(MultiStoreReturn)
             End Using
             RMSHelpers.SetFocusToRMS()
