@@ -56,6 +56,8 @@ Namespace CentralService
                 Case "ReferenceEntityMgmt/GetAllCountries"
                     DeviceOf(args)
                     Return Result(_data.Countries.OrderBy(Function(c) c.Name), Nothing)
+                Case "OrderProcessing/ProcessGiftCard"
+                    Return Result(ProcessGiftCard(DirectCast(args("request"), JObject)), Nothing)
                 Case "OrderProcessing/RecordVisit"
                     DeviceOf(args)
                     Return Result(View(RecordVisit(args.Value(Of Integer)("customerId")), AllLists), Nothing)

@@ -89,6 +89,11 @@ Namespace LorlaVel.VSFramework.OrderProcessing
             PostAsync("SaveSubscriberGroupMembership", New With {membership, option1, option2}, Sub(a, e, c) RaiseEvent SaveSubscriberGroupMembershipCompleted(Me, New SaveSubscriberGroupMembershipCompletedEventArgs(a, e, c, userState)))
         End Sub
 
+        ''' <summary>Carries out the request on the card; a request the card's data does not allow comes back with Success False and the reason in Message.</summary>
+        Public Function ProcessGiftCard(ByVal request As GiftCardRequest) As GiftCardResponse
+            Return Value(Of GiftCardResponse)(Post("ProcessGiftCard", New With {request}), "Result")
+        End Function
+
         ''' <summary>Counts a visit of the customer, from the register with the device key; returns the customer. An unknown customer throws ServiceFaultException.</summary>
         Public Function RecordVisit(ByVal deviceKey As String, ByVal customerId As Integer) As Customer
             Return Value(Of Customer)(Post("RecordVisit", New With {deviceKey, customerId}), "Result")
