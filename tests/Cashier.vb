@@ -55,6 +55,7 @@ Public Class Cashier
     ''' <summary>Watches from the start of a test: a dialog that no answer fits for 10 seconds is closed and counted.</summary>
     Public Shared Sub Watch()
         Unexpected.Clear()
+        _waitingSince = DateTime.Now
         Ticker.Start()
     End Sub
 
@@ -75,6 +76,7 @@ Public Class Cashier
         End If
         Dim answer = Answers(0)
         Answers.RemoveAt(0)
+        _waitingSince = DateTime.Now ' the 10 seconds count from the cashier's last act
         top.BeginInvoke(answer.Item2, top) ' after this tick, so that a dialog it opens is answered too
     End Sub
 End Class
