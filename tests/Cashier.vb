@@ -76,7 +76,6 @@ Public Class Cashier
         End If
         Dim answer = Answers(0)
         Answers.RemoveAt(0)
-        _waitingSince = DateTime.Now ' the 10 seconds count from the cashier's last act
         top.BeginInvoke(answer.Item2, top) ' after this tick, so that a dialog it opens is answered too
     End Sub
 End Class
