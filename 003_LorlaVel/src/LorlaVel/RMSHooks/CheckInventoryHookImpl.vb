@@ -20,7 +20,8 @@ Public Class CheckInventoryHookImpl
         If CheckForDisabledHooks() Then Return True
 
         Try
-            ' Quantities by item, several lines of one item together; the connector's shipping lines are charges, not stock.
+            ' Quantities by item, several lines of one item together; the connector's shipping lines
+            ' are charges, not stock.
             Dim quantities As New Dictionary(Of String, Decimal)(StringComparer.OrdinalIgnoreCase)
             For Each entry In Session.Transaction.Entries
                 Dim lookupCode As String = CStr(entry.Item.ItemLookupCode).Trim()
