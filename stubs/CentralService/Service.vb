@@ -58,12 +58,25 @@ Namespace CentralService
                     Return Result(_data.Countries.OrderBy(Function(c) c.Name), Nothing)
                 Case "OrderProcessing/ProcessGiftCard"
                     Return Result(ProcessGiftCard(DirectCast(args("request"), JObject)), Nothing)
+                Case "OrderProcessing/LoadCouponFromBusinessKey"
+                    DeviceOf(args)
+                    Return Result(_data.Coupons.FirstOrDefault(Function(c) String.Equals(c.Code, args.Value(Of String)("code"), StringComparison.OrdinalIgnoreCase)), Nothing)
+                Case "OrderProcessing/GetAllActiveCouponsByChannel"
+                    DeviceOf(args)
+                    Return Result(_data.Coupons.Where(AddressOf IsActive), Nothing)
+                Case "OrderProcessing/GetAllActiveCoupons"
+                    Return Result(_data.Coupons.Where(AddressOf IsActive), Nothing)
+                Case "OrderProcessing/CalculateOrder"
+                    Return CalculateOrder(Of Order)(args)
+                Case "OrderProcessing/CalculateTransactionDiscounts"
+                    Return CalculateOrder(Of Transaction)(args)
                 Case "OrderProcessing/RecordVisit"
                     DeviceOf(args)
                     Return Result(View(RecordVisit(args.Value(Of Integer)("customerId")), AllLists), Nothing)
                 Case "OrderProcessing/LoadTransaction"
                     Return Result(_data.Transactions.FirstOrDefault(Function(t) t.StoreId = args.Value(Of Integer)("storeId") AndAlso t.TransactionNumber = args.Value(Of Integer)("transactionNumber")), Nothing)
             End Select
+            If operation.StartsWith("api/v4/") Then Return RestAnswer(operation, args)
             Throw New ServiceFaultException("No operation " & operation & ".")
         End Function
 

@@ -14,6 +14,8 @@ Namespace CentralService
         Public Property States As New List(Of State)
         Public Property Countries As New List(Of Country)
         Public Property GiftCards As New List(Of GiftCard)
+        Public Property Coupons As New List(Of Coupon)
+        Public Property DiscountRules As New List(Of DiscountRuleData)
         ''' <summary>The sales of the chain's stores.</summary>
         Public Property Transactions As New List(Of Transaction)
 

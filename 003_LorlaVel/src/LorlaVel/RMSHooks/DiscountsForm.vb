@@ -59,6 +59,9 @@ Public Class DiscountsForm
         End Set
     End Property
 
+    ''' <summary>The discounts the cashier excluded from the calculation; Exclude... rewrites it in place.</summary>
+    Public Property ExcludedDiscounts As List(Of CartDiscountDto)
+
     Private Sub bOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
 
     End Sub
@@ -68,8 +71,6 @@ Public Class DiscountsForm
     ''' check read it without a null check.
     ''' </summary>
     Private Sub DiscountSummaryForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        ShowDiscounts()
-
         ' OK stays disabled while an order discount and a gift card sale are both in the cart, so
         ' the cashier must change coupons or cancel.
         If CheckForOrderDiscountsWithGiftCards() Then
@@ -78,6 +79,7 @@ Public Class DiscountsForm
             btnOK.Enabled = False
         End If
 
+        ShowDiscounts()
     End Sub
 
     ' This function is used with the Order Level Discount check as gift cards aren't valid
@@ -153,8 +155,8 @@ Public Class DiscountsForm
 
 
         ' With no coupons, automated processing accepts the result without showing anything, even
-        ' when discounts or loyalty apply. This runs during Load.
-        If _automatedProcessing AndAlso _calculatedCart.AppliedCoupons.Count = 0 Then
+        ' when discounts or loyalty apply, unless the gift card check disabled OK. This runs during Load.
+        If _automatedProcessing AndAlso _calculatedCart.AppliedCoupons.Count = 0 AndAlso btnOK.Enabled Then
             DialogResult = DialogResult.OK
             Close()
             Return
@@ -189,7 +191,7 @@ Public Class DiscountsForm
     ''' leaves the list and this form as they were.
     ''' </summary>
     Private Sub btnApplyCoupon_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnApplyCoupon.Click
-        Using applyCouponsDialog As New LorlaVel.POSConnector.RMS.Dialogs.ApplyCoupons
+        Using applyCouponsDialog As New ApplyCoupons
 
             applyCouponsDialog.CurrentCoupons = _coupons
             applyCouponsDialog.IsManager = IsManager
@@ -216,6 +218,20 @@ Public Class DiscountsForm
 
         End Using
 
+    End Sub
+
+    ''' <summary>
+    ''' OK on the exclusions closes this form with Retry, so the caller can recalculate without them.
+    ''' </summary>
+    Private Sub btnExclude_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnExclude.Click
+        Using excludeDialog As New ExcludeDiscountsForm
+            excludeDialog.DiscountList = _calculatedCart.AppliedDiscounts
+            excludeDialog.ExcludedDiscountList = ExcludedDiscounts
+            If excludeDialog.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
+                Me.DialogResult = Windows.Forms.DialogResult.Retry
+                Me.Close()
+            End If
+        End Using
     End Sub
 
     ''' <summary>
