@@ -77,6 +77,11 @@ Namespace CentralService
                     Return Result(SaveShippingAddress(args("address").ToObject(Of ShippingAddress)(), problems), problems)
                 Case "OrderProcessing/GetShippingPrices"
                     Return Result(ShippingPrices(args("address").ToObject(Of ShippingAddress)(), args("lines").ToObject(Of OrderLine())()), Nothing)
+                Case "OrderProcessing/RecordVisit"
+                    DeviceOf(args)
+                    Return Result(View(RecordVisit(args.Value(Of Integer)("customerId")), AllLists), Nothing)
+                Case "OrderProcessing/LoadTransaction"
+                    Return Result(_data.Transactions.FirstOrDefault(Function(t) t.StoreId = args.Value(Of Integer)("storeId") AndAlso t.TransactionNumber = args.Value(Of Integer)("transactionNumber")), Nothing)
             End Select
             If operation.StartsWith("api/v4/") Then Return RestAnswer(operation, args)
             Throw New ServiceFaultException("No operation " & operation & ".")

@@ -18,6 +18,8 @@ Namespace CentralService
         Public Property DiscountRules As New List(Of DiscountRuleData)
         Public Property ShippingAddresses As New List(Of ShippingAddress)
         Public Property CarrierServices As New List(Of CarrierService)
+        ''' <summary>The sales of the chain's stores.</summary>
+        Public Property Transactions As New List(Of Transaction)
 
         Public Shared Function Load(ByVal path As String) As ServiceData
             Return JsonConvert.DeserializeObject(Of ServiceData)(File.ReadAllText(path))
