@@ -17,6 +17,10 @@ Public Class TransactionInfo
     Public Property GiftCardTransactionList As New List(Of GiftCardTransaction)
     Public Property BlankHeader As Boolean
     Public Property Channel As Order.Channels
+    ''' <summary>What the tender calculated for the sale; the receipt keeps them in b_OrderData.</summary>
+    Public Property CalculatedTransaction As Transaction
+    Public Property CurrentOrder As Order
+    Public Property OrderInfo As OrderInfo
 
     Public Sub SetChannel(ByVal channel As Order.Channels)
         Me.Channel = channel
