@@ -211,6 +211,11 @@ Namespace POS
             End Get
         End Property
 
+        ''' <summary>Changes the line's price; its full price stays.</summary>
+        Public Sub SetPrice(ByVal price As Decimal)
+            _Price = price
+        End Sub
+
         ''' <summary>Returns 0 when done, 500 when the cashier lacks the privilege to change tax.</summary>
         Public Function SetTaxable(ByVal value As Boolean) As Integer
             If Not _transaction.Session.Cashier.HasPrivilege(Cashier.ChangeTaxPrivilege) Then Return 500

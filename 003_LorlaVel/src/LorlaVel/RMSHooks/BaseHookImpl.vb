@@ -141,13 +141,13 @@ Public Class BaseHookImpl
         Return Session.Transaction.Entries.Add(lookupCode, quantity, price)
     End Function
 
-    ''' <summary>The transaction as the loyalty calculator takes it: its lines, the loaded loyalty customer, the coupons and the excluded discounts given.</summary>
+    ''' <summary>The transaction as the loyalty calculator takes it: its lines (a line this code priced at its full price), the loaded loyalty customer, the coupons and the excluded discounts given.</summary>
     Protected Function GetCartRequest(ByVal coupons As List(Of Coupon), ByVal excludedDiscounts As List(Of CartDiscountDto)) As CartRequestDto
         Dim cart As New CartRequestDto
         If GetTransInfo().LoadedCustomer IsNot Nothing Then cart.CustomerId = GetTransInfo().LoadedCustomer.Id
         For Each entry In Session.Transaction.Entries
             cart.Lines.Add(New CartRequestLineDto With {.ProductCode = CStr(entry.Item.ItemLookupCode).Trim(), .ProductName = entry.Description,
-                                                        .Quantity = entry.QuantityPurchased, .Price = entry.Price, .Tax = entry.Tax})
+                                                        .Quantity = entry.QuantityPurchased, .Price = If(entry.PriceSource = 16, entry.FullPrice, entry.Price), .Tax = entry.Tax})
         Next
         cart.CouponCodes.AddRange(coupons.Select(Function(c) c.Code))
         cart.ExcludedDiscountCodes.AddRange(excludedDiscounts.Select(Function(d) d.Code))

@@ -1,5 +1,8 @@
 Imports LorlaVel.POSConnector.RMS
+Imports LorlaVel.POSConnector.RMS.Configuration
+Imports LorlaVel.VSFramework.DTOs
 Imports LorlaVel.VSFramework.Logging
+Imports LorlaVel.VSFramework.OrderProcessing
 
 Namespace LorlaVel.RMSHooks
 ''' <summary>
@@ -25,6 +28,8 @@ Public Class TenderHookImpl
         Try
             ' Returns: the loyalty a recalled sale earned, taken back.
 
+            If Not ProcessDiscounts() Then Return False
+
             ' Gift cards: the card lines and the gift-card tender queued for TenderEnd.
 
             ' Compliance: the ship order submitted and checked.
@@ -39,5 +44,54 @@ Public Class TenderHookImpl
             Return False
         End Try
     End Function
+
+    ''' <summary>
+    ''' For a sale with a loyalty customer: the loyalty calculation and its summary, which shows only
+    ''' when coupons apply. Cancel there, or a calculation cancelled or failed, fails the tender. On OK
+    ''' the calculated transaction and its info are kept for the receipt and, with
+    ''' MergeOrderWithTransaction, the calculated prices go onto the host's entries.
+    ''' </summary>
+    Private Function ProcessDiscounts() As Boolean
+        If Session.Transaction.TransactionType <> 1 OrElse GetTransInfo().LoadedCustomer Is Nothing OrElse Not HookUserSettings.Current.EnablePOSLoyalty Then Return True
+
+        Dim discounts As New CalculateDiscountsHookImpl(Session)
+        If discounts.ShowDiscounts(True) <> DialogResult.OK Then Return False
+
+        Dim cart As CartResponseDto = discounts.CalculatedCart
+        Dim calculated As New Transaction With {.CustomerId = GetTransInfo().LoadedCustomer.Id, .OrderDiscount = cart.OrderDiscount}
+        Dim mergeLines As New List(Of TrxMergeLine)
+        ' The calculator answers line for line, in the order of the host's entries.
+        For Each line In cart.Lines
+            Dim discount As New LineDiscount With {.ProductDiscount = line.Price - line.SalePrice + line.Discount, .OrderDiscount = line.OrderDiscount}
+            calculated.Lines.Add(New OrderLine With {.LookupCode = line.ProductCode, .ProductName = line.ProductName, .Quantity = line.Quantity, .Price = line.Price, .ProductDiscount = discount.ProductDiscount})
+            ' Price source 16 marks a price set by this code, 1 a normal one.
+            mergeLines.Add(New TrxMergeLine(line.ProductCode, Nothing, If(discount.ProductDiscount + discount.OrderDiscount = 0, 1, 16), line.Quantity, False, Nothing) With {
+                           .LineId = mergeLines.Count + 1, .Price = line.Price - discount.ProductDiscount - discount.OrderDiscount})
+        Next
+
+        Dim info As New OrderInfo
+        info.Discounts.AddRange(cart.AppliedDiscounts.Select(Function(d) New OrderDiscount With {.Rule = New DiscountRule With {.Name = d.Name}}))
+        info.Coupons.AddRange(GetTransInfo().CurrentCoupons.Where(Function(c) cart.AppliedCoupons.Any(Function(a) a.Code = c.Code)).Select(Function(c) New OrderCoupon With {.Id = c.Id}))
+        GetTransInfo().CalculatedTransaction = calculated
+        GetTransInfo().OrderInfo = info
+
+        If HookUserSettings.Current.MergeOrderWithTransaction Then MergeWithTransaction(mergeLines)
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Writes each line's calculated price and price source onto its entry. A gift card keeps its
+    ''' price, which is the card's value (see DiscountsForm).
+    ''' </summary>
+    Private Sub MergeWithTransaction(ByVal mergeLines As List(Of TrxMergeLine))
+        For Each line In mergeLines
+            If line.LookupCode.StartsWith(RMSConnectorSettings.Current.GiftCardActivateLookupCode, StringComparison.InvariantCultureIgnoreCase) OrElse
+               line.LookupCode.StartsWith(RMSConnectorSettings.Current.GiftCardIncrementLookupCode, StringComparison.InvariantCultureIgnoreCase) Then Continue For
+
+            Dim entry = Session.Transaction.Entries(line.LineId)
+            If entry.Price <> line.Price Then entry.SetPrice(line.Price)
+            entry.PriceSource = line.PriceSource
+        Next
+    End Sub
 End Class
 End Namespace
