@@ -17,7 +17,6 @@ Public Class TenderJobTests
     Public Sub LoyaltyOn()
         RMSConnectorSettings.Current.NoLoyaltyProcessing = False
         RMSConnectorSettings.Current.SetValue("ShowPOSConnectorOnInitializeTransaction", False)
-        HookUserSettings.Current.HookOffline = False
         HookUserSettings.Current.MergeOrderWithTransaction = True
         HookUtils.CompletingTransaction = False
         Cashier.Watch()
@@ -25,6 +24,7 @@ Public Class TenderJobTests
 
     <TearDown>
     Public Sub EveryDialogAnswered()
+        HookUserSettings.Current.HookOffline = False
         Assert.That(Cashier.Pending(), [Is].EqualTo(0), "dialogs that did not open")
         Assert.That(Cashier.Unexpected, [Is].Empty, "dialogs that were not expected")
     End Sub
