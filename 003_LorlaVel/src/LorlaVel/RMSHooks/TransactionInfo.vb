@@ -19,6 +19,10 @@ Public Class TransactionInfo
     Public Property Channel As Order.Channels
     ''' <summary>The discounts the cashier excluded from the loyalty calculation.</summary>
     Public Property ExcludedDiscounts As New List(Of LorlaVel.VSFramework.DTOs.CartDiscountDto)
+    ''' <summary>What the tender calculated for the sale; the receipt keeps them in b_OrderData.</summary>
+    Public Property CalculatedTransaction As Transaction
+    Public Property CurrentOrder As Order
+    Public Property OrderInfo As OrderInfo
 
     Public Sub SetChannel(ByVal channel As Order.Channels)
         Me.Channel = channel
