@@ -16,7 +16,7 @@ Public Class ShippingJobTests
     End Function
 
     ''' <summary>Once the first prices are listed, picks the address (as the list shows it).</summary>
-    Private Shared Sub PickAddress(ByVal address As String)
+    Friend Shared Sub PickAddress(ByVal address As String)
         Cashier.Answer(Of ShipForm)(
             Sub(f)
                 Dim combo = DirectCast(f.Controls.Find("cbShipLocations", True)(0), ComboBox)
@@ -25,7 +25,7 @@ Public Class ShippingJobTests
     End Sub
 
     ''' <summary>Once the prices for the address are listed, picks the service and presses OK.</summary>
-    Private Shared Sub ChooseService(ByVal address As String, ByVal service As String)
+    Friend Shared Sub ChooseService(ByVal address As String, ByVal service As String)
         Cashier.Answer(Of ShipForm)(
             Sub(f)
                 Dim prices = DirectCast(f.Controls.Find("lbShipService", True)(0), ListBox)

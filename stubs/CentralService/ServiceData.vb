@@ -20,6 +20,11 @@ Namespace CentralService
         Public Property CarrierServices As New List(Of CarrierService)
         ''' <summary>The sales of the chain's stores.</summary>
         Public Property Transactions As New List(Of Transaction)
+        ''' <summary>The ship orders submitted.</summary>
+        Public Property Orders As New List(Of Order)
+        Public Property ComplianceRules As New List(Of ComplianceRule)
+        ''' <summary>The ZIP codes the service knows, each with its city and state: what addresses are verified against.</summary>
+        Public Property ZipCodes As New List(Of ShippingAddress)
 
         Public Shared Function Load(ByVal path As String) As ServiceData
             Return JsonConvert.DeserializeObject(Of ServiceData)(File.ReadAllText(path))
@@ -33,5 +38,18 @@ Namespace CentralService
         Public Property BaseCharge As Decimal
         Public Property ChargePerPound As Decimal
         Public Property StateCharges As New Dictionary(Of String, Decimal)
+    End Class
+
+    ''' <summary>
+    ''' A compliance rule: with a ProductCode, the product may not be shipped to State; without one, the
+    ''' ship-to and billing addresses must match their ZIP codes. An order at OverrideLevel or higher is
+    ''' not checked against it.
+    ''' </summary>
+    Public Class ComplianceRule
+        Public Property Code As String
+        Public Property Description As String
+        Public Property ProductCode As String
+        Public Property State As String
+        Public Property OverrideLevel As Integer
     End Class
 End Namespace

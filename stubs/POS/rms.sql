@@ -82,4 +82,5 @@ INSERT INTO POSButton (SequenceNumber, Caption, Command, Type, ImagePath) VALUES
 INSERT INTO Customer (AccountNumber, FirstName, LastName, CustomText1, CustomNumber1, CustomDate1) VALUES
     ('C1001', 'Jane', 'Doe', 'Gold', 2, '2019-05-01'),
     ('C1002', 'John', 'Smith', NULL, 0, NULL),
-    ('C1003', 'Maria', 'Garcia', NULL, 0, NULL);
+    ('C1003', 'Maria', 'Garcia', NULL, 0, NULL),
+    ('C1004', 'Tom', 'Lee', NULL, 0, NULL);

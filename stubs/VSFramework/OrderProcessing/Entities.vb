@@ -147,13 +147,15 @@ Namespace LorlaVel.VSFramework.OrderProcessing
         End Enum
 
         Public Property Id As Integer
-        ''' <summary>How strictly the order is checked for compliance (1 = the least the order may be lowered to).</summary>
+        ''' <summary>The compliance level the order is checked at: 1 checks every rule, a higher level waives the rules it overrides.</summary>
         Public Property ComplianceLevel As Integer
         ''' <summary>The loyalty customer (0: none).</summary>
         Public Property CustomerId As Integer
         Public Property Lines As New List(Of OrderLine)
         ''' <summary>The order-level discount of the order, as calculated.</summary>
         Public Property OrderDiscount As Decimal
+        ''' <summary>Where a ship order goes.</summary>
+        Public Property ShippingAddress As ShippingAddress
     End Class
 
     ''' <summary>Why an order failed its compliance check: one area (Target, Key, ErrorCode) or a list of issues.</summary>
@@ -163,6 +165,8 @@ Namespace LorlaVel.VSFramework.OrderProcessing
         Public Property Key As String
         Public Property ErrorCode As String
         Public Property Issues As List(Of ComplianceIssue)
+        ''' <summary>For an address the service could not verify (Target ShippingAddress or Customer): the address it proposes, if any.</summary>
+        Public Property SuggestedAddress As ShippingAddress
     End Class
 
     Public Class ComplianceIssue

@@ -154,6 +154,14 @@ Namespace LorlaVel.VSFramework.OrderProcessing
         Public Function LoadTransaction(ByVal storeId As Integer, ByVal transactionNumber As Integer) As Transaction
             Return Value(Of Transaction)(Post("LoadTransaction", New With {storeId, transactionNumber}), "Result")
         End Function
+
+        ''' <summary>Submits the ship order (Id 0: a new one) at its compliance level: returns it with its id, complianceProblems the rules it fails; Nothing with problems filled when it cannot be taken.</summary>
+        Public Function SubmitOrder(ByVal order As Order, ByRef complianceProblems As ComplianceProblemReport(), ByRef problems As ProblemReport()) As Order
+            Dim answer = Post("SubmitOrder", New With {order})
+            complianceProblems = Value(Of ComplianceProblemReport())(answer, "complianceProblems")
+            problems = Value(Of ProblemReport())(answer, "problems")
+            Return Value(Of Order)(answer, "Result")
+        End Function
     End Class
 
     ''' <summary>The outcome of an ...Async call: Error, Cancelled, UserState, Result and the problems reported.</summary>

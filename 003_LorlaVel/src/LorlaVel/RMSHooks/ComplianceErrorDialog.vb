@@ -3,6 +3,7 @@
 Imports System.Text
 Imports LorlaVel.VSFramework.OrderProcessing
 Imports LorlaVel.POSConnector.RMS
+Imports LorlaVel.POSConnector.RMS.Configuration
 #End Region
 
 Namespace LorlaVel.RMSHooks

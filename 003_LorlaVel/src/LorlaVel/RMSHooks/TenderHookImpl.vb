@@ -33,6 +33,7 @@ Public Class TenderHookImpl
             ' Gift cards: the card lines and the gift-card tender queued for TenderEnd.
 
             ' Compliance: the ship order submitted and checked.
+            If Not ProcessCompliance() Then Return False
 
             LogProcessTime("TenderHook", startTime)
             Return True
