@@ -82,6 +82,8 @@ Namespace CentralService
                     Return Result(View(RecordVisit(args.Value(Of Integer)("customerId")), AllLists), Nothing)
                 Case "OrderProcessing/LoadTransaction"
                     Return Result(_data.Transactions.FirstOrDefault(Function(t) t.StoreId = args.Value(Of Integer)("storeId") AndAlso t.TransactionNumber = args.Value(Of Integer)("transactionNumber")), Nothing)
+                Case "OrderProcessing/SubmitBalances"
+                    Return SubmitBalances(args)
             End Select
             If operation.StartsWith("api/v4/") Then Return RestAnswer(operation, args)
             Throw New ServiceFaultException("No operation " & operation & ".")

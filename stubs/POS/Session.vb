@@ -112,6 +112,11 @@ Namespace POS
                 Return Total - Tenders.Sum(Function(t) t.AmountIn - t.AmountOut)
             End Get
         End Property
+
+        ''' <summary>A tender that a hook puts on the transaction (e.g. loyalty dollars); the cashier's next tender pays what is still due.</summary>
+        Public Sub AddTender(ByVal description As String, ByVal amount As Decimal)
+            Tenders.Add(New Tender With {.Description = description, .AmountIn = amount})
+        End Sub
     End Class
 
     ''' <summary>The lines of the transaction: 1-based, enumerable (over a copy, so a line can be removed while enumerating).</summary>

@@ -189,6 +189,8 @@ Namespace LorlaVel.VSFramework.OrderProcessing
     Public Class OrderInfo
         Public Property Discounts As New List(Of OrderDiscount)
         Public Property Coupons As New List(Of OrderCoupon)
+        ''' <summary>What the sale earned and used of the customer's loyalty balances, as submitted.</summary>
+        Public Property Balances As New List(Of OrderBalance)
     End Class
 
     ''' <summary>The service's copy of a POS transaction.</summary>

@@ -154,6 +154,15 @@ Namespace LorlaVel.VSFramework.OrderProcessing
         Public Function LoadTransaction(ByVal storeId As Integer, ByVal transactionNumber As Integer) As Transaction
             Return Value(Of Transaction)(Post("LoadTransaction", New With {storeId, transactionNumber}), "Result")
         End Function
+
+        ''' <summary>
+        ''' Changes the customer's loyalty balances by the balances and by what the cart (Nothing: none)
+        ''' earns and uses as the loyalty calculator prices it; returns the cart's balances. A balance
+        ''' that would fall below zero refuses the whole (ServiceFaultException).
+        ''' </summary>
+        Public Function SubmitBalances(ByVal deviceKey As String, ByVal customerId As Integer, ByVal cart As LorlaVel.VSFramework.DTOs.CartRequestDto, ByVal balances As List(Of OrderBalance)) As List(Of OrderBalance)
+            Return Value(Of List(Of OrderBalance))(Post("SubmitBalances", New With {deviceKey, customerId, cart, balances}), "Result")
+        End Function
     End Class
 
     ''' <summary>The outcome of an ...Async call: Error, Cancelled, UserState, Result and the problems reported.</summary>

@@ -21,6 +21,8 @@ Public Class TenderEndHookImpl
 
         If RMSConnectorSettings.Current.NoLoyaltyProcessing Then Return True
 
+        SubmitLoyalty()
+
         ' if we aren't enabled for gift card processing, return
         If Not CurrentDevice.GiftEnabled Then Return True
 
@@ -46,6 +48,28 @@ Public Class TenderEndHookImpl
 
         Return True ' always signal success
     End Function
+
+    ''' <summary>
+    ''' Submits the loaded customer's loyalty for the sale: the loyalty dollars tendered and, when the
+    ''' tender calculated the sale, what it earns and uses, which then goes with the sale's order info
+    ''' for the receipt to keep (a return takes it back). A refusal is shown; the sale still ends.
+    ''' </summary>
+    Private Sub SubmitLoyalty()
+        Dim info As TransactionInfo = GetTransInfo()
+        If info.LoadedCustomer Is Nothing OrElse (info.CalculatedTransaction Is Nothing AndAlso info.LoyaltyBalances.Count = 0) Then Return
+
+        Using submit As New SubmitLoyaltyAsync
+            submit.Customer = info.LoadedCustomer
+            submit.Balances = info.LoyaltyBalances
+            If info.CalculatedTransaction IsNot Nothing Then submit.Cart = GetCartRequest(info.CurrentCoupons, info.ExcludedDiscounts)
+            If RMSHelpers.DisplayDialog(submit) <> DialogResult.OK Then
+                RMSHelpers.DisplayMessageBox(ShortConnectorTitle, "The loyalty balances of this sale were not submitted." &
+                                             If(submit.ErrorInformation Is Nothing, "", Environment.NewLine & Environment.NewLine & submit.ErrorInformation.Message), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            ElseIf info.OrderInfo IsNot Nothing Then
+                info.OrderInfo.Balances.AddRange(submit.EarnedBalances)
+            End If
+        End Using
+    End Sub
 
     ''' <summary>
     ''' Sorts by Action value, lowest first. List.Sort is unstable, so transactions with equal

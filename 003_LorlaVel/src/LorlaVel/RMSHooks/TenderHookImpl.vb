@@ -27,6 +27,7 @@ Public Class TenderHookImpl
         Dim startTime As DateTime = DateTime.Now
         Try
             ' Returns: the loyalty a recalled sale earned, taken back.
+            If Not CheckReturn() Then Return False
 
             If Not ProcessDiscounts() Then Return False
 
@@ -93,5 +94,40 @@ Public Class TenderHookImpl
             entry.PriceSource = line.PriceSource
         Next
     End Sub
+
+    ''' <summary>
+    ''' For a sale recalled as a return: what the original sale earned and used of the customer's
+    ''' loyalty (its order data), of which the cashier takes back up to that in LoyaltyReturnForm; the
+    ''' customer's balances change by it at once. Cancel there, or a refused change, fails the tender.
+    ''' </summary>
+    Private Function CheckReturn() As Boolean
+        If Session.Transaction.RecallType <> 1 OrElse Session.Transaction.RecallId = 0 Then Return True
+
+        Dim trx As Transaction = Nothing, order As Order = Nothing, info As OrderInfo = Nothing
+        HookUtils.LoadOrderData(CInt(Session.Transaction.RecallId), trx, order, info)
+        If trx Is Nothing OrElse info Is Nothing Then Return True
+        Dim points = info.Balances.Where(Function(b) b.Action = OrderBalance.UpdateLoyaltyPoints).Sum(Function(b) b.Value)
+        Dim dollars = info.Balances.Where(Function(b) b.Action = OrderBalance.UpdateLoyaltyDollars).Sum(Function(b) b.Value)
+        If points = 0 AndAlso dollars = 0 Then Return True
+
+        Using returnForm As New LoyaltyReturnForm
+            returnForm.MaximumDollars = dollars
+            returnForm.MaximumPoints = points
+            returnForm.ReturnedDollars = dollars
+            returnForm.ReturnedPoints = points
+            If RMSHelpers.DisplayDialog(returnForm) <> DialogResult.OK Then Return False
+
+            Using submit As New SubmitLoyaltyAsync
+                submit.Customer = New Customer With {.Id = trx.CustomerId}
+                submit.Balances = New List(Of OrderBalance) From {
+                    New OrderBalance With {.Action = OrderBalance.UpdateLoyaltyPoints, .Value = -returnForm.ReturnedPoints},
+                    New OrderBalance With {.Action = OrderBalance.UpdateLoyaltyDollars, .Value = -returnForm.ReturnedDollars}}
+                If RMSHelpers.DisplayDialog(submit) = DialogResult.OK Then Return True
+                RMSHelpers.DisplayMessageBox(ShortConnectorTitle, "The loyalty of the returned sale could not be taken back." &
+                                             If(submit.ErrorInformation Is Nothing, "", Environment.NewLine & Environment.NewLine & submit.ErrorInformation.Message), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                Return False
+            End Using
+        End Using
+    End Function
 End Class
 End Namespace

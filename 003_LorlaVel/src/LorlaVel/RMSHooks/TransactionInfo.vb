@@ -23,6 +23,8 @@ Public Class TransactionInfo
     Public Property CalculatedTransaction As Transaction
     Public Property CurrentOrder As Order
     Public Property OrderInfo As OrderInfo
+    ''' <summary>The loyalty dollars tendered (LoyaltyTenderHookImpl); TenderEnd submits them.</summary>
+    Public Property LoyaltyBalances As New List(Of OrderBalance)
 
     Public Sub SetChannel(ByVal channel As Order.Channels)
         Me.Channel = channel
