@@ -72,7 +72,9 @@ INSERT INTO Item (ItemLookupCode, Description, Price, Cost, Weight, Taxable, Qua
     ('100-2002', 'T-Shirt', 19.99, 7.25, 0.4, 1, 25),
     ('100-3003', 'Gift Wrap', 2.50, 0.40, 0.1, 0, 100),
     ('SHIPPING', 'Shipping', 0, 0, 0, 0, 0),
-    ('SHIPPINGTAX', 'Shipping Tax', 0, 0, 0, 0, 0);
+    ('SHIPPINGTAX', 'Shipping Tax', 0, 0, 0, 0, 0),
+    ('GIFTCARDSALE', 'Gift Card', 0, 0, 0, 0, 100),
+    ('GIFTCARDINC', 'Gift Card Reload', 0, 0, 0, 0, 0);
 INSERT INTO POSButton (SequenceNumber, Caption, Command, Type, ImagePath) VALUES
     (0, 'Customer View', 'LorlaVel.RMSComHooks.POSConnectorHook', 0, NULL),
     (1, 'Calculate Discounts', 'LorlaVel.RMSComHooks.CalculateDiscountsHook', 0, NULL),

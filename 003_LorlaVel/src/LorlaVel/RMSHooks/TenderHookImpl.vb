@@ -31,6 +31,7 @@ Public Class TenderHookImpl
             If Not ProcessDiscounts() Then Return False
 
             ' Gift cards: the card lines and the gift-card tender queued for TenderEnd.
+            If Not ProcessGiftCards() Then Return False
 
             ' Compliance: the ship order submitted and checked.
 
@@ -76,6 +77,53 @@ Public Class TenderHookImpl
         GetTransInfo().OrderInfo = info
 
         If HookUserSettings.Current.MergeOrderWithTransaction Then MergeWithTransaction(mergeLines)
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' The sale's gift-card lines and the gift-card tender. A card sold for nothing fails the tender,
+    ''' and so, unless EnableMultipleGiftCards, do more than one card line or a line of more than one
+    ''' card. A line that gives cards back (its quantity and price of opposite signs) returns them, or
+    ''' for a recalled void voids them, at once in GiftCardForm, where Cancel fails the tender. Each
+    ''' card sold or added to is queued for TenderEnd at the line's price, and with the gift-card
+    ''' tender the sale's total is queued to be redeemed. The list is made again at each tender.
+    ''' </summary>
+    Private Function ProcessGiftCards() As Boolean
+        Dim transaction = Session.Transaction
+        Dim queue = GetTransInfo().GiftCardTransactionList
+        queue.Clear()
+        Dim cardLines = 0
+        For Each entry In transaction.Entries
+            Dim code As String = entry.Item.ItemLookupCode
+            Dim activate = code.StartsWith(RMSConnectorSettings.Current.GiftCardActivateLookupCode, StringComparison.OrdinalIgnoreCase)
+            If entry.QuantityPurchased = 0 OrElse Not (activate OrElse code.StartsWith(RMSConnectorSettings.Current.GiftCardIncrementLookupCode, StringComparison.OrdinalIgnoreCase)) Then Continue For
+
+            ' Only sales (1) and returns (2) sell cards.
+            If activate AndAlso entry.Price = 0 AndAlso (transaction.TransactionType = 1 OrElse transaction.TransactionType = 2) Then
+                RMSHelpers.DisplayMessageBox(ShortConnectorTitle, "Gift Card sales cannot be sold for zero dollar ($0.00) amounts.", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                Return False
+            End If
+            cardLines += 1
+            If Not HookUserSettings.Current.EnableMultipleGiftCards AndAlso (cardLines > 1 OrElse Math.Abs(entry.QuantityPurchased) > 1) Then
+                RMSHelpers.DisplayMessageBox(ShortConnectorTitle, "You may only sell or return one gift card per transaction.", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Return False
+            End If
+
+            Dim cards = CInt(Math.Abs(entry.QuantityPurchased))
+            If entry.QuantityPurchased * entry.Price > 0 Then
+                For card = 1 To cards
+                    queue.Add(New GiftCardTransaction With {.Action = If(activate, GiftCardTransaction.Actions.Activate, GiftCardTransaction.Actions.AddBalance), .Amount = Math.Abs(entry.Price)})
+                Next
+            ElseIf entry.QuantityPurchased * entry.Price < 0 AndAlso {0, 1, 3, 4, 5}.Contains(CInt(transaction.RecallType)) Then
+                ' Recall type 3 is a void; a sale (0), return (1), order (4) or lay-by (5) returns the cards.
+                Using form As New GiftCardForm With {.RegisterId = Session.Register.ID, .CardAmount = Math.Abs(entry.Price), .CardCount = cards, .InTransaction = True,
+                                                     .Action = If(transaction.RecallType = 3, GiftCardForm.GiftCardFormAction.Void, GiftCardForm.GiftCardFormAction.ReturnCard)}
+                    If RMSHelpers.DisplayDialog(form) = DialogResult.Cancel Then Return False
+                End Using
+            End If
+        Next
+
+        If GetTransInfo().GiftCardTender Then queue.Add(New GiftCardTransaction With {.Action = GiftCardTransaction.Actions.Redeem, .Amount = transaction.Total})
         Return True
     End Function
 
