@@ -137,6 +137,7 @@ Public Class GiftCardJobTests
     <Test>
     Public Sub ACardSoldForNothingOrMoreThanOneCardCancelsTheTenderUnlessMultipleCardsAreOn()
         Dim refused As New List(Of String)
+        HookUserSettings.Current.EnableMultipleGiftCards = False
         For Each lines In {"item GIFTCARDSALE 1", "item GIFTCARDSALE 1 10.00" & vbLf & "item GIFTCARDINC 1 5.00", "item GIFTCARDSALE 2 10.00"}
             Cashier.Press("OK")
             refused.Add(Hooks(HostSale.Run(Cashier101 & lines & vbLf & "tender Cash")))
