@@ -155,6 +155,15 @@ Namespace LorlaVel.VSFramework.OrderProcessing
             Return Value(Of Transaction)(Post("LoadTransaction", New With {storeId, transactionNumber}), "Result")
         End Function
 
+        ''' <summary>
+        ''' Changes the customer's loyalty balances by the balances and by what the cart (Nothing: none)
+        ''' earns and uses as the loyalty calculator prices it; returns the cart's balances. A balance
+        ''' that would fall below zero refuses the whole (ServiceFaultException).
+        ''' </summary>
+        Public Function SubmitBalances(ByVal deviceKey As String, ByVal customerId As Integer, ByVal cart As LorlaVel.VSFramework.DTOs.CartRequestDto, ByVal balances As List(Of OrderBalance)) As List(Of OrderBalance)
+            Return Value(Of List(Of OrderBalance))(Post("SubmitBalances", New With {deviceKey, customerId, cart, balances}), "Result")
+        End Function
+
         ''' <summary>Submits the ship order (Id 0: a new one) at its compliance level: returns it with its id, complianceProblems the rules it fails; Nothing with problems filled when it cannot be taken.</summary>
         Public Function SubmitOrder(ByVal order As Order, ByRef complianceProblems As ComplianceProblemReport(), ByRef problems As ProblemReport()) As Order
             Dim answer = Post("SubmitOrder", New With {order})
