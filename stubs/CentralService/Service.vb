@@ -84,6 +84,8 @@ Namespace CentralService
                     Return Result(_data.Transactions.FirstOrDefault(Function(t) t.StoreId = args.Value(Of Integer)("storeId") AndAlso t.TransactionNumber = args.Value(Of Integer)("transactionNumber")), Nothing)
                 Case "OrderProcessing/SubmitBalances"
                     Return SubmitBalances(args)
+                Case "OrderProcessing/SubmitOrder"
+                    Return SubmitOrder(args("order").ToObject(Of Order)())
             End Select
             If operation.StartsWith("api/v4/") Then Return RestAnswer(operation, args)
             Throw New ServiceFaultException("No operation " & operation & ".")

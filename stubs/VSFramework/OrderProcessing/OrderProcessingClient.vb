@@ -163,6 +163,14 @@ Namespace LorlaVel.VSFramework.OrderProcessing
         Public Function SubmitBalances(ByVal deviceKey As String, ByVal customerId As Integer, ByVal cart As LorlaVel.VSFramework.DTOs.CartRequestDto, ByVal balances As List(Of OrderBalance)) As List(Of OrderBalance)
             Return Value(Of List(Of OrderBalance))(Post("SubmitBalances", New With {deviceKey, customerId, cart, balances}), "Result")
         End Function
+
+        ''' <summary>Submits the ship order (Id 0: a new one) at its compliance level: returns it with its id, complianceProblems the rules it fails; Nothing with problems filled when it cannot be taken.</summary>
+        Public Function SubmitOrder(ByVal order As Order, ByRef complianceProblems As ComplianceProblemReport(), ByRef problems As ProblemReport()) As Order
+            Dim answer = Post("SubmitOrder", New With {order})
+            complianceProblems = Value(Of ComplianceProblemReport())(answer, "complianceProblems")
+            problems = Value(Of ProblemReport())(answer, "problems")
+            Return Value(Of Order)(answer, "Result")
+        End Function
     End Class
 
     ''' <summary>The outcome of an ...Async call: Error, Cancelled, UserState, Result and the problems reported.</summary>

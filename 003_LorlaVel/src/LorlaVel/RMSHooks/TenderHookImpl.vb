@@ -35,6 +35,7 @@ Public Class TenderHookImpl
             If Not ProcessGiftCards() Then Return False
 
             ' Compliance: the ship order submitted and checked.
+            If Not ProcessCompliance() Then Return False
 
             LogProcessTime("TenderHook", startTime)
             Return True
