@@ -82,3 +82,36 @@ Public Class Cashier
         top.BeginInvoke(answer.Item2, top) ' after this tick, so that a dialog it opens is answered too
     End Sub
 End Class
+
+''' <summary>
+''' What every job's tests start and end with: loyalty processing on, no customer search at a new
+''' transaction, a new POS day; at the end every dialog answered and none unexpected.
+''' </summary>
+Public MustInherit Class JobTests
+    Protected Const Cashier101 As String = "cashier 101 Alice Baker" & vbLf & "register 1" & vbLf
+
+    <NUnit.Framework.SetUp>
+    Public Sub LoyaltyOn()
+        LorlaVel.POSConnector.RMS.Configuration.RMSConnectorSettings.Current.NoLoyaltyProcessing = False
+        LorlaVel.POSConnector.RMS.Configuration.RMSConnectorSettings.Current.SetValue("ShowPOSConnectorOnInitializeTransaction", False)
+        LorlaVel.RMSHooks.HookUtils.CompletingTransaction = False
+        Cashier.Watch()
+    End Sub
+
+    <NUnit.Framework.TearDown>
+    Public Sub EveryDialogAnswered()
+        NUnit.Framework.Assert.That(Cashier.Pending(), NUnit.Framework.Is.EqualTo(0), "dialogs that did not open")
+        NUnit.Framework.Assert.That(Cashier.Unexpected, NUnit.Framework.Is.Empty, "dialogs that were not expected")
+    End Sub
+
+    ''' <summary>Searches the open customer window for the text and selects the first customer found; look sees the window first.</summary>
+    Protected Shared Sub ChooseCustomer(ByVal search As String, Optional ByVal look As Action(Of LorlaVel.POSConnector.Core.CustomerView) = Nothing)
+        Cashier.Answer(Of LorlaVel.POSConnector.Core.CustomerView)(
+            Sub(f)
+                If look IsNot Nothing Then look(f)
+                f.Controls.OfType(Of TextBox)().Single().Text = search
+                Cashier.Click(f, "Find")
+                Cashier.Click(f, "Select")
+            End Sub)
+    End Sub
+End Class

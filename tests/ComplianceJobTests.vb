@@ -8,6 +8,8 @@ Imports LorlaVel.VSFramework.OrderProcessing
 ''' <summary>J5 Tender, its compliance step: a shipped sale from the POS stand-in, the dialogs answered by the test.</summary>
 <TestFixture>
 Public Class ComplianceJobTests
+    Inherits JobTests
+
     Private Const Oakland As String = "88 Grand Avenue Oakland, CA 94612"
 
     ''' <summary>Answers the shipping dialog with Jane Doe's Oakland address.</summary>
@@ -24,19 +26,6 @@ Public Class ComplianceJobTests
     Private Shared Function Find(Of T As Control)(ByVal f As Form, ByVal name As String) As T
         Return DirectCast(f.Controls.Find(name, True).Single(), T)
     End Function
-
-    <SetUp>
-    Public Sub LoyaltyOn()
-        RMSConnectorSettings.Current.NoLoyaltyProcessing = False
-        HookUtils.CompletingTransaction = False
-        Cashier.Watch()
-    End Sub
-
-    <TearDown>
-    Public Sub EveryDialogAnswered()
-        Assert.That(Cashier.Pending(), [Is].EqualTo(0), "dialogs that did not open")
-        Assert.That(Cashier.Unexpected, [Is].Empty, "dialogs that were not expected")
-    End Sub
 
     <Test>
     Public Sub AShipOrderToAStateAProductMayNotGoToIsStoppedAndCancelBlocksTheTender()

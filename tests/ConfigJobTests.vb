@@ -10,6 +10,8 @@ Imports LorlaVel.VSFramework.Mapper
 ''' <summary>J22: the configuration dialog as the admin tool's stand-in opens it, then the POS stand-in's buttons.</summary>
 <TestFixture>
 Public Class ConfigJobTests
+    Inherits JobTests
+
     Private Const SettingsKey As String = "Software\GARLAVEXRetail\RMSEnhancementPack"
     Private _seedButtons As List(Of RMSButton)
 
@@ -30,13 +32,10 @@ Public Class ConfigJobTests
         HostSale.Run("") ' the database up and the core hooks registered
         _seedButtons = Buttons()
         Registry.LocalMachine.DeleteSubKeyTree(SettingsKey, False)
-        Cashier.Watch()
     End Sub
 
     <TearDown>
     Public Sub SeedButtonsBack()
-        Assert.That(Cashier.Pending(), [Is].EqualTo(0), "dialogs that did not open")
-        Assert.That(Cashier.Unexpected, [Is].Empty, "dialogs that were not expected")
         Dim mapper = DBEntityMapper.GetMapper(Of RMSButton)()
         Buttons().ForEach(Sub(b) mapper.DeleteEntity(b, False))
         For Each button In _seedButtons

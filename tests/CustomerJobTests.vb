@@ -7,32 +7,7 @@ Imports LorlaVel.RMSHooks
 ''' <summary>J3, J4, J8, J11, J14, J21: the transaction's start and the loyalty customer, from the POS stand-in.</summary>
 <TestFixture>
 Public Class CustomerJobTests
-    Private Const Cashier101 As String = "cashier 101 Alice Baker" & vbLf & "register 1" & vbLf
-
-    ''' <summary>Searches the open customer window for the text and selects the first customer found; look sees the window first.</summary>
-    Friend Shared Sub ChooseCustomer(ByVal search As String, Optional ByVal look As Action(Of CustomerView) = Nothing)
-        Cashier.Answer(Of CustomerView)(
-            Sub(f)
-                If look IsNot Nothing Then look(f)
-                f.Controls.OfType(Of TextBox)().Single().Text = search
-                Cashier.Click(f, "Find")
-                Cashier.Click(f, "Select")
-            End Sub)
-    End Sub
-
-    <SetUp>
-    Public Sub LoyaltyOn()
-        RMSConnectorSettings.Current.NoLoyaltyProcessing = False
-        RMSConnectorSettings.Current.SetValue("ShowPOSConnectorOnInitializeTransaction", False)
-        HookUtils.CompletingTransaction = False
-        Cashier.Watch()
-    End Sub
-
-    <TearDown>
-    Public Sub EveryDialogAnswered()
-        Assert.That(Cashier.Pending(), [Is].EqualTo(0), "dialogs that did not open")
-        Assert.That(Cashier.Unexpected, [Is].Empty, "dialogs that were not expected")
-    End Sub
+    Inherits JobTests
 
     <Test>
     Public Sub NewTransactionRegistersTheRegisterAndOpensFindCustomer()

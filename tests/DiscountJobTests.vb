@@ -13,33 +13,16 @@ Imports LorlaVel.VSFramework.OrderProcessing
 ''' <summary>J9 Calculate Discounts and J13 Apply Coupon from the POS stand-in; the calculator's rules.</summary>
 <TestFixture>
 Public Class DiscountJobTests
+    Inherits JobTests
+
     ''' <summary>Two mugs and a T-shirt.</summary>
     Private Const TwoItems As String = "cashier 101 Alice Baker" & vbLf & "register 1" & vbLf & "item 100-1001 2" & vbLf & "item 100-2002 1" & vbLf
-    ''' <summary>With the loyalty customer Jane Doe, chosen through Find Customer (ChooseJane answers it).</summary>
+    ''' <summary>With the loyalty customer Jane Doe, chosen through Find Customer (ChooseCustomer answers it).</summary>
     Private Const JanesSale As String = TwoItems & "button LorlaVel.RMSComHooks.FindCustomerHook" & vbLf
 
     <SetUp>
-    Public Sub LoyaltyOn()
-        RMSConnectorSettings.Current.NoLoyaltyProcessing = False
-        RMSConnectorSettings.Current.SetValue("ShowPOSConnectorOnInitializeTransaction", False)
+    Public Sub NoDelayBeforeTheCancelDialog()
         RMSConnectorSettings.Current.SetValue("DelayLoyaltyCalculationCancelDialog", False)
-        HookUtils.CompletingTransaction = False
-        Cashier.Watch()
-    End Sub
-
-    Private Shared Sub ChooseJane()
-        Cashier.Answer(Of CustomerView)(
-            Sub(f)
-                f.Controls.OfType(Of TextBox)().Single().Text = "jane"
-                Cashier.Click(f, "Find")
-                Cashier.Click(f, "Select")
-            End Sub)
-    End Sub
-
-    <TearDown>
-    Public Sub EveryDialogAnswered()
-        Assert.That(Cashier.Pending(), [Is].EqualTo(0), "dialogs that did not open")
-        Assert.That(Cashier.Unexpected, [Is].Empty, "dialogs that were not expected")
     End Sub
 
     Private Shared Function Shown(ByVal form As Form, ByVal name As String) As String
@@ -63,7 +46,7 @@ Public Class DiscountJobTests
 
     <Test>
     Public Sub CalculateDiscountsShowsTheDiscountsPointsAndCouponOfTheSale()
-        ChooseJane()
+        ChooseCustomer("jane")
         TypeCoupon("SAVE10")
         AcceptCoupons(1)
         Dim summary As String = Nothing
@@ -84,7 +67,7 @@ Public Class DiscountJobTests
 
     <Test>
     Public Sub PreviewCouponsAndExcludeFeedBackIntoTheCalculation()
-        ChooseJane()
+        ChooseCustomer("jane")
         TypeCoupon("SAVE10")
         AcceptCoupons(1)
         Dim subtotal As String = Nothing, tax As Object = Nothing, afterExclude As String = Nothing, afterCoupons As String = Nothing, previous As String = Nothing

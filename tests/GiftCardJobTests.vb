@@ -9,7 +9,7 @@ Imports LorlaVel.VSFramework.OrderProcessing
 ''' <summary>J15, J16, J7: the gift-card buttons and the tender's card lines from the POS stand-in; the gift-card dialogs against the central service's cards.</summary>
 <TestFixture>
 Public Class GiftCardJobTests
-    Private Const Cashier101 As String = "cashier 101 Alice Baker" & vbLf & "register 1" & vbLf
+    Inherits JobTests
 
     ''' <summary>Enters the card in the open gift-card dialog (and the amount, when given) and presses Submit.</summary>
     Private Shared Sub Submit(ByVal card As String, Optional ByVal amount As String = Nothing)
@@ -25,19 +25,6 @@ Public Class GiftCardJobTests
     Private Shared Function Balance(ByVal card As String) As Decimal
         Return HookUtils.GetOrderProcessingWebService().ProcessGiftCard(New GiftCardRequest(card) With {.Action = GiftCardAction.Check}).CardBalance
     End Function
-
-    <SetUp>
-    Public Sub LoyaltyOn()
-        RMSConnectorSettings.Current.NoLoyaltyProcessing = False
-        HookUtils.CompletingTransaction = False
-        Cashier.Watch()
-    End Sub
-
-    <TearDown>
-    Public Sub EveryDialogAnswered()
-        Assert.That(Cashier.Pending(), [Is].EqualTo(0), "dialogs that did not open")
-        Assert.That(Cashier.Unexpected, [Is].Empty, "dialogs that were not expected")
-    End Sub
 
     <Test>
     Public Sub BalanceCheckRefusesAnUnknownCardAndShowsTheBalanceOfAKnownOne()

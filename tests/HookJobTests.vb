@@ -8,20 +8,11 @@ Imports LorlaVel.RMSHooks
 ''' <summary>J17 Multi-store Return, J18 Check Inventory, J19 Record Visit, J20 Sales Transaction Options, from the POS stand-in.</summary>
 <TestFixture>
 Public Class HookJobTests
-    Private Const Cashier101 As String = "cashier 101 Alice Baker" & vbLf & "register 1" & vbLf
-
-    <SetUp>
-    Public Sub LoyaltyOn()
-        RMSConnectorSettings.Current.NoLoyaltyProcessing = False
-        HookUtils.CompletingTransaction = False
-        Cashier.Watch()
-    End Sub
+    Inherits JobTests
 
     <TearDown>
-    Public Sub EveryDialogAnswered()
+    Public Sub NoSearchAtNewTransaction()
         RMSConnectorSettings.Current.ShowPOSConnectorOnInitializeTransaction = False
-        Assert.That(Cashier.Pending(), [Is].EqualTo(0), "dialogs that did not open")
-        Assert.That(Cashier.Unexpected, [Is].Empty, "dialogs that were not expected")
     End Sub
 
     ''' <summary>Looks up the sale in the open return dialog; act then sees the dialog.</summary>
@@ -76,7 +67,7 @@ Public Class HookJobTests
     <Test>
     Public Sub RecordVisitCountsAVisitOfTheLoadedCustomer()
         Dim before = HookUtils.OrderProcessingService.LoadCustomerFromAccountNumber("C1001").Visits
-        CustomerJobTests.ChooseCustomer("jane")
+        ChooseCustomer("jane")
         Cashier.Press("OK")
 
         Dim sale = HostSale.Run(Cashier101 & "button LorlaVel.RMSComHooks.FindCustomerHook" & vbLf & "button LorlaVel.RMSComHooks.RecordVisitHook")

@@ -8,24 +8,12 @@ Imports LorlaVel.VSFramework.OrderProcessing
 ''' <summary>J12 Loyalty Tender and the loyalty of a return (J5's return step), from the POS stand-in, against the central service's balances.</summary>
 <TestFixture>
 Public Class LoyaltyJobTests
+    Inherits JobTests
+
     ''' <summary>Two mugs and a T-shirt: for a loyalty customer 27.37 after the calculator's discounts, earning 27 points and 0.55 loyalty dollars.</summary>
     Private Const Sale As String = "cashier 101 Alice Baker" & vbLf & "register 1" & vbLf & "item 100-1001 2" & vbLf & "item 100-2002 1" & vbLf
     Private Const FindCustomer As String = "button LorlaVel.RMSComHooks.FindCustomerHook" & vbLf
     Private Const LoyaltyTenderButton As String = "button LorlaVel.RMSComHooks.LoyaltyTenderHook" & vbLf
-
-    <SetUp>
-    Public Sub LoyaltyOn()
-        RMSConnectorSettings.Current.NoLoyaltyProcessing = False
-        RMSConnectorSettings.Current.SetValue("ShowPOSConnectorOnInitializeTransaction", False)
-        HookUtils.CompletingTransaction = False
-        Cashier.Watch()
-    End Sub
-
-    <TearDown>
-    Public Sub EveryDialogAnswered()
-        Assert.That(Cashier.Pending(), [Is].EqualTo(0), "dialogs that did not open")
-        Assert.That(Cashier.Unexpected, [Is].Empty, "dialogs that were not expected")
-    End Sub
 
     Private Shared Function Balances(ByVal accountNumber As String) As Decimal()
         Dim customer = HookUtils.OrderProcessingService.LoadCustomerFromAccountNumber(accountNumber)
@@ -50,7 +38,7 @@ Public Class LoyaltyJobTests
     <Test>
     Public Sub LoyaltyDollarsPayPartOfTheSaleAndTheServersBalanceDropsByThem()
         Dim before = Balances("C1001")
-        CustomerJobTests.ChooseCustomer("jane")
+        ChooseCustomer("jane")
         Dim shown As String() = Nothing, tooMuch = True
         Cashier.Answer(Of LoyaltyTender)(
             Sub(f)
@@ -78,7 +66,7 @@ Public Class LoyaltyJobTests
     <Test>
     Public Sub TheServiceRefusesLoyaltyDollarsTheCustomerNoLongerHoldsAndTheSaleStillEnds()
         Dim before = Balances("C1002")
-        CustomerJobTests.ChooseCustomer("john")
+        ChooseCustomer("john")
         Cashier.Answer(Of LoyaltyTender)(Sub(f) Cashier.Click(f, "Apply"))
         Dim run = HostSale.Run(Sale & FindCustomer & LoyaltyTenderButton)
         ' The customer spends part of them elsewhere before this run ends.
@@ -98,7 +86,7 @@ Public Class LoyaltyJobTests
 
     <Test>
     Public Sub AReturnTakesBackUpToTheLoyaltyTheSaleEarned()
-        CustomerJobTests.ChooseCustomer("jane")
+        ChooseCustomer("jane")
         Dim run = HostSale.Run(Sale & FindCustomer & "tender Cash")
         Dim before = Balances("C1001")
         Dim shown As String() = Nothing
@@ -121,7 +109,7 @@ Public Class LoyaltyJobTests
     Public Sub AReturnOfASaleThatEarnedNothingOpensNoFormAndTakesItsRefundInLoyaltyDollarsWithinTheTotal()
         Dim run = HostSale.Run(Sale & "tender Cash")
         Dim before = Balances("C1001")
-        CustomerJobTests.ChooseCustomer("jane")
+        ChooseCustomer("jane")
         Dim positive = True, beyondTotal = True
         Cashier.Answer(Of LoyaltyTender)(
             Sub(f)

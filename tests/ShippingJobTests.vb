@@ -9,7 +9,7 @@ Imports LorlaVel.VSFramework.OrderProcessing
 ''' <summary>J10: shipping the sale, from the POS stand-in, the shipping dialog answered by the test.</summary>
 <TestFixture>
 Public Class ShippingJobTests
-    Private Const Cashier101 As String = "cashier 101 Alice Baker" & vbLf & "register 1" & vbLf
+    Inherits JobTests
 
     Private Shared Function Listed(ByVal f As ShipForm, ByVal address As String) As Boolean
         Return f.Controls.Find("btnOK", True)(0).Enabled AndAlso (address Is Nothing OrElse f.Controls.Find("cbShipLocations", True)(0).Text = address)
@@ -39,18 +39,9 @@ Public Class ShippingJobTests
     End Function
 
     <SetUp>
-    Public Sub LoyaltyOn()
-        RMSConnectorSettings.Current.NoLoyaltyProcessing = False
-        HookUtils.CompletingTransaction = False
+    Public Sub ShipItemsLookedUpAgain()
         ' A new POS process: the ship items are looked up again.
         GetType(ShippingHookImpl).GetField("shippingItemsValidated", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, False)
-        Cashier.Watch()
-    End Sub
-
-    <TearDown>
-    Public Sub EveryDialogAnswered()
-        Assert.That(Cashier.Pending(), [Is].EqualTo(0), "dialogs that did not open")
-        Assert.That(Cashier.Unexpected, [Is].Empty, "dialogs that were not expected")
     End Sub
 
     <Test>

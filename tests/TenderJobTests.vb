@@ -8,35 +8,26 @@ Imports LorlaVel.VSFramework.OrderProcessing
 ''' <summary>J5 Tender and J6 PrintReceipt from the POS stand-in: the discounts at tender, the order data kept with the sale.</summary>
 <TestFixture>
 Public Class TenderJobTests
+    Inherits JobTests
+
     ''' <summary>Two mugs and a T-shirt.</summary>
     Private Const Sale As String = "cashier 101 Alice Baker" & vbLf & "register 1" & vbLf & "item 100-1001 2" & vbLf & "item 100-2002 1" & vbLf
     ''' <summary>The loyalty customer Jane Doe, then the coupon SAVE10.</summary>
     Private Const JaneWithCoupon As String = "button LorlaVel.RMSComHooks.FindCustomerHook" & vbLf & "button LorlaVel.RMSComHooks.ApplyCouponHook" & vbLf
 
     <SetUp>
-    Public Sub LoyaltyOn()
-        RMSConnectorSettings.Current.NoLoyaltyProcessing = False
-        RMSConnectorSettings.Current.SetValue("ShowPOSConnectorOnInitializeTransaction", False)
+    Public Sub PricesGoOntoTheSale()
         HookUserSettings.Current.MergeOrderWithTransaction = True
-        HookUtils.CompletingTransaction = False
-        Cashier.Watch()
     End Sub
 
     <TearDown>
-    Public Sub EveryDialogAnswered()
+    Public Sub HooksOnline()
         HookUserSettings.Current.HookOffline = False
-        Assert.That(Cashier.Pending(), [Is].EqualTo(0), "dialogs that did not open")
-        Assert.That(Cashier.Unexpected, [Is].Empty, "dialogs that were not expected")
     End Sub
 
     ''' <summary>Answers Find Customer with Jane Doe, and with coupon the Apply Coupons dialog with SAVE10.</summary>
     Private Shared Sub ChooseJane(Optional ByVal coupon As Boolean = True)
-        Cashier.Answer(Of CustomerView)(
-            Sub(f)
-                f.Controls.OfType(Of TextBox)().Single().Text = "jane"
-                Cashier.Click(f, "Find")
-                Cashier.Click(f, "Select")
-            End Sub)
+        ChooseCustomer("jane")
         If Not coupon Then Return
         Cashier.Answer(Of ApplyCoupons)(
             Sub(f)
