@@ -36,13 +36,13 @@ Public Class BaseHookImpl
     End Function
 
     Protected Function GetTransInfo() As TransactionInfo
-        If _transInfo Is Nothing Then _transInfo = New TransactionInfo
-        Return _transInfo
+        Return CurrentTransInfo()
     End Function
 
     ''' <summary>The per-transaction state, for the forms that keep to it (HookUtils.CurrentCoupons).</summary>
     Friend Shared Function CurrentTransInfo() As TransactionInfo
-        Return New BaseHookImpl().GetTransInfo()
+        If _transInfo Is Nothing Then _transInfo = New TransactionInfo
+        Return _transInfo
     End Function
 
     Protected Sub InitializeTransInfo()

@@ -99,7 +99,7 @@ Public Class DiscountsForm
     ''' Matches codes by case-insensitive prefix, so any code starting with the configured activate
     ''' or increment code counts as a gift card.
     ''' </summary>
-    Private Function IsGiftCardProduct(lookupCode As String)
+    Friend Shared Function IsGiftCardProduct(lookupCode As String)
 
         If lookupCode.StartsWith(RMSConnectorSettings.Current.GiftCardActivateLookupCode, StringComparison.InvariantCultureIgnoreCase) OrElse
             lookupCode.StartsWith(RMSConnectorSettings.Current.GiftCardIncrementLookupCode, StringComparison.InvariantCultureIgnoreCase) Then

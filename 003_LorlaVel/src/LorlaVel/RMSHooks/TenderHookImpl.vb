@@ -135,8 +135,7 @@ Public Class TenderHookImpl
     ''' </summary>
     Private Sub MergeWithTransaction(ByVal mergeLines As List(Of TrxMergeLine))
         For Each line In mergeLines
-            If line.LookupCode.StartsWith(RMSConnectorSettings.Current.GiftCardActivateLookupCode, StringComparison.InvariantCultureIgnoreCase) OrElse
-               line.LookupCode.StartsWith(RMSConnectorSettings.Current.GiftCardIncrementLookupCode, StringComparison.InvariantCultureIgnoreCase) Then Continue For
+            If DiscountsForm.IsGiftCardProduct(line.LookupCode) Then Continue For
 
             Dim entry = Session.Transaction.Entries(line.LineId)
             If entry.Price <> line.Price Then entry.SetPrice(line.Price)
