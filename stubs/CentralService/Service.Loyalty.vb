@@ -15,8 +15,7 @@ Namespace CentralService
         ''' </summary>
         Private Function SubmitBalances(ByVal args As JObject) As JObject
             DeviceOf(args)
-            Dim customer = _data.Customers.FirstOrDefault(Function(c) c.Id = args.Value(Of Integer)("customerId"))
-            If customer Is Nothing Then Throw New ServiceFaultException("No customer has id " & args.Value(Of Integer)("customerId") & ".")
+            Dim customer = CustomerOf(args.Value(Of Integer)("customerId"))
             Dim earned As New List(Of OrderBalance)
             Dim cart = args("cart").ToObject(Of CartRequestDto)()
             If cart IsNot Nothing Then

@@ -104,6 +104,13 @@ Namespace CentralService
             Return device
         End Function
 
+        ''' <summary>The customer with the id; an unknown id is refused.</summary>
+        Private Function CustomerOf(ByVal customerId As Integer) As Customer
+            Dim customer = _data.Customers.FirstOrDefault(Function(c) c.Id = customerId)
+            If customer Is Nothing Then Throw New ServiceFaultException("No customer has id " & customerId & ".")
+            Return customer
+        End Function
+
         ''' <summary>The text (case-insensitive) in the account number, a name, the e-mail address or the phone number.</summary>
         Private Shared Function Matches(ByVal customer As Customer, ByVal text As String) As Boolean
             Return {customer.AccountNumber, customer.FirstName & " " & customer.LastName, customer.EmailAddress, customer.PhoneNumber}.Any(
