@@ -1,5 +1,6 @@
 Imports System.Windows.Forms
 Imports NUnit.Framework
+Imports LorlaVel.Controls
 Imports LorlaVel.POSConnector.Core
 Imports LorlaVel.POSConnector.RMS.Configuration
 Imports LorlaVel.RMSHooks
@@ -111,5 +112,27 @@ Public Class TenderJobTests
         Finally
             ConnectorSettings.Current.SetValue("LoyaltyCustomUrl", "http://127.0.0.1:" & CentralServiceStart.Port & "/")
         End Try
+    End Sub
+    <Test>
+    Public Sub AShippedSaleTenderedAgainAfterACancelledTenderKeepsItsShippingCharge()
+        Dim charges As New List(Of Decimal)
+        For Each cancelFirst In {False, True}
+            ShippingJobTests.PickAddress("88 Grand Avenue Oakland, CA 94612")
+            ShippingJobTests.ChooseService("88 Grand Avenue Oakland, CA 94612", "Ground")
+            If cancelFirst Then Cashier.Answer(Of ComplianceAlertDialog)(Sub(f) Cashier.Click(f, "Cancel"))
+            Cashier.Answer(Of ComplianceAlertDialog)(Sub(f) Cashier.Click(f, "Compliance Settings..."))
+            Cashier.Answer(Of ComplianceSettings)(
+                Sub(f)
+                    DirectCast(f.Controls.Find("nudLevel", True).Single(), NumericUpDown).Value = 2
+                    Cashier.Click(f, "OK")
+                End Sub)
+
+            Dim result = HostSale.Run("cashier 105 Mia Manager" & vbLf & "privileges 9 11" & vbLf & "register 1" & vbLf & "customer C1001" & vbLf & "item 100-1001 2" & vbLf &
+                                      "item 100-2002 1" & vbLf & "button Shipping" & vbLf & "tender Cash" & If(cancelFirst, vbLf & "tender Cash", ""))
+
+            charges.Add(result.Completed.Single().Entries.Cast(Of POS.Entry)().Single(Function(e) e.Item.ItemLookupCode = "SHIPPING").Price)
+        Next
+        Assert.That(charges(0), [Is].GreaterThan(0D))
+        Assert.That(charges(1), [Is].EqualTo(charges(0)))
     End Sub
 End Class

@@ -169,7 +169,7 @@ Namespace POS
             Me.Item = item
             QuantityPurchased = quantity
             Me.Price = price
-            FullPrice = item.Price
+            FullPrice = price
             Taxable = item.Taxable
         End Sub
 
@@ -179,7 +179,7 @@ Namespace POS
         ''' <summary>What a work order holds for later pick-up; the stand-in rings sales only, so 0.</summary>
         Public ReadOnly Property QuantityOnOrder As Decimal
         Public ReadOnly Property Price As Decimal
-        ''' <summary>The item's regular price.</summary>
+        ''' <summary>The price the line was added at (the item's price unless one was given), before any discount.</summary>
         Public ReadOnly Property FullPrice As Decimal
         Public ReadOnly Property Taxable As Boolean
         ''' <summary>1 = normal.</summary>
