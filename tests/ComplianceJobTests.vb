@@ -13,7 +13,7 @@ Public Class ComplianceJobTests
     Private Const Oakland As String = "88 Grand Avenue Oakland, CA 94612"
 
     ''' <summary>Answers the shipping dialog with Jane Doe's Oakland address.</summary>
-    Private Shared Sub ShipToOakland()
+    Friend Shared Sub ShipToOakland()
         ShippingJobTests.PickAddress(Oakland)
         ShippingJobTests.ChooseService(Oakland, "Ground")
     End Sub

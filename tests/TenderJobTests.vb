@@ -117,8 +117,7 @@ Public Class TenderJobTests
     Public Sub AShippedSaleTenderedAgainAfterACancelledTenderKeepsItsShippingCharge()
         Dim charges As New List(Of Decimal)
         For Each cancelFirst In {False, True}
-            ShippingJobTests.PickAddress("88 Grand Avenue Oakland, CA 94612")
-            ShippingJobTests.ChooseService("88 Grand Avenue Oakland, CA 94612", "Ground")
+            ComplianceJobTests.ShipToOakland()
             If cancelFirst Then Cashier.Answer(Of ComplianceAlertDialog)(Sub(f) Cashier.Click(f, "Cancel"))
             Cashier.Answer(Of ComplianceAlertDialog)(Sub(f) Cashier.Click(f, "Compliance Settings..."))
             Cashier.Answer(Of ComplianceSettings)(
