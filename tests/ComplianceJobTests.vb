@@ -103,7 +103,7 @@ Public Class ComplianceJobTests
     End Sub
 
     <Test>
-    Public Sub ACashierCannotGoPastItsOverrideLevelAndACancelledSettingsDialogStopsTheOrder()
+    Public Sub ACashierCannotGoPastItsOverrideLevelAndACancelledSettingsDialogLeavesTheAlertOpen()
         Dim cashierMayChange = True
         ShipToOakland()
         Cashier.Answer(Of ComplianceAlertDialog)(
@@ -127,6 +127,7 @@ Public Class ComplianceJobTests
                 Find(Of NumericUpDown)(f, "nudLevel").Value = 2
                 Cashier.Click(f, "Cancel")
             End Sub)
+        Cashier.Answer(Of ComplianceAlertDialog)(Sub(f) Cashier.Click(f, "Cancel"))
         Dim managerSale = MugToOakland("9 11")
 
         Assert.That(cashierMayChange, [Is].False, "the level button, shown for the cashier's override level 1")

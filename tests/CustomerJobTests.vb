@@ -78,9 +78,35 @@ Public Class CustomerJobTests
         Dim sale = HostSale.Run(Cashier101 & "button LorlaVel.RMSComHooks.FindCustomerHook" & vbLf & "button Email Registration")
 
         Dim saved = HookUtils.OrderProcessingService.LoadCustomerFromAccountNumber("C1001")
+        StringAssert.Contains("EmailRegistrationHook: True", sale.Output)
         Assert.That(saved.EmailAddress, [Is].EqualTo("jane.new@example.com"))
         Assert.That(saved.GroupMemberships.Select(Function(m) m.SubscriberGroup.Name), Has.Member("Weekly Deals"))
         StringAssert.Contains("jane.new@example.com", sale.StatusHtml)
+    End Sub
+
+    <Test>
+    Public Sub EmailRegistrationStaysUsableAfterAnUnknownQuickSetCustomerOrACancelledChoiceAmongDuplicates()
+        For Each name In {"Pat", "Sam"}
+            HookUtils.GetOrderProcessingWebService().SaveCustomer(New LorlaVel.VSFramework.OrderProcessing.Customer With {.FirstName = name, .LastName = "Twin", .EmailAddress = "twins@example.com"}, False, False, Nothing)
+        Next
+        ConnectorSettings.Current.SetValue("CustomerQuickSetButtons", "Nobody|C9999")
+        Dim idle = Function(f As EmailRegistration) Not DirectCast(f.Controls.Find("sbFooter", True).Single(), StatusStrip).Items("progbarStatus").Visible
+        Cashier.Answer(Of EmailRegistration)(Sub(f) Cashier.Click(f, "Nobody"))
+        Cashier.Press("OK")
+        Cashier.Answer(Of EmailRegistration)(
+            Sub(f)
+                f.Controls.Find("txtEmailAddress", True).Single().Text = "twins@example.com"
+                Cashier.Click(f, "Save")
+            End Sub, idle)
+        Cashier.Answer(Of LorlaVel.POSConnector.DuplicateCustomerResolution)(Sub(f) Cashier.Click(f, "Cancel"))
+        Cashier.Answer(Of EmailRegistration)(Sub(f) Cashier.Click(f, "Cancel"), Function(f) idle(f) AndAlso f.Controls.Find("btnSave", True).Single().Enabled)
+        Try
+            HostSale.Run(Cashier101 & "button Email Registration")
+        Finally
+            ConnectorSettings.Current.SetValue("CustomerQuickSetButtons", "")
+        End Try
+
+        StringAssert.Contains("quick-set customer was not found", Cashier.Messages.Last())
     End Sub
 
     <Test>

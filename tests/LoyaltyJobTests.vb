@@ -93,13 +93,17 @@ Public Class LoyaltyJobTests
         Cashier.Answer(Of LoyaltyReturnForm)(
             Sub(f)
                 shown = {Text(f, "txtPointsAccrued"), Text(f, "txtPointsReturned"), Text(f, "txtDollarsReturned")}
+                f.Controls.Find("txtPointsReturned", True).Single().Text = "99999999999"
+                Cashier.Click(f, "OK")
                 f.Controls.Find("txtPointsReturned", True).Single().Text = "20"
                 Cashier.Click(f, "OK")
             End Sub)
+        Cashier.Press("OK")
 
         run.RunLines({"recall " & run.Completed.Single().TransactionNumber & " 1", "tender Cash"}, Nothing)
 
         Assert.That(shown, [Is].EqualTo({"27", "27", "0.55"}))
+        StringAssert.Contains("Points returned must be an integer number between 0 and 27", Cashier.Messages.Last())
         StringAssert.Contains("Tender hook LorlaVel.RMSComHooks.TenderHook: True", run.Output)
         Assert.That(run.Completed.Last().TransactionType, [Is].EqualTo(2))
         Assert.That(Balances("C1001"), [Is].EqualTo({before(0) - 20, before(1) - 0.55D}))

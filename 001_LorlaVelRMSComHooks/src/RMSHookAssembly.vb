@@ -15,10 +15,11 @@ Public Class RMSHookAssembly
             Dim hookAssemblyPath = Path.Combine(Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location), "RMSHooks.dll")
 
             Try
-                ' A missing file leaves the field Nothing, so the next call tries loading
-                ' again.
+                ' A missing file throws and leaves the field Nothing, so the next call tries
+                ' loading again.
                 _hookAssembly = System.Reflection.Assembly.LoadFrom(hookAssemblyPath)
             Catch ex As FileNotFoundException
+                Throw
 
             Catch ex As Exception
                 Throw
@@ -34,6 +35,7 @@ Public Class RMSHookAssembly
             Try
                 _connectorAssembly = System.Reflection.Assembly.LoadFrom(connectorAssemblyPath)
             Catch ex As FileNotFoundException
+                Throw
 
             Catch ex As Exception
                 Throw

@@ -20,13 +20,15 @@ Namespace LanbeLor
             Dim button As POSButton
             button = New POSButton()
 
-            For Each btn As POSButton In buttons
+            ' Walks a copy, since a deleted button leaves the list too.
+            For Each btn As POSButton In buttons.ToArray()
                 Dim cmd As String = btn.Command.Value.ToLower()
 
                 ' Commands are lower-cased first, so matching ignores case and catches any command
                 ' containing either text.
                 If cmd.Contains("evtretail") Or cmd.Contains("lanbelor") Then
                     btn.EntityMapper.DeleteEntity(btn, False)
+                    buttons.Remove(btn)
                 End If
             Next
 
@@ -40,6 +42,7 @@ Namespace LanbeLor
             For Each btn As POSButton In buttons
                 btn.EntityMapper.DeleteEntity(btn, False)
             Next
+            buttons.Clear()
 
         End Sub
 

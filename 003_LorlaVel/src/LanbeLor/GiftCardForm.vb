@@ -361,7 +361,10 @@ Public Class GiftCardForm
             result = CType(e.Result, GiftCardResponse)
 
             If result.Success Then
+                ' The balance shows in the amount box, which a balance check hides until now.
                 If result.Action = GiftCardAction.Balance Then
+                    lblAmount.Visible = True
+                    txtAmount.Visible = True
                     txtAmount.Text = result.CardBalance.ToString("C")
                 Else
                     MessageBox.Show(result.Message, "Gift Card Result", MessageBoxButtons.OK, MessageBoxIcon.Information)

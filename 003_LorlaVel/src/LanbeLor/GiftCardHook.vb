@@ -23,16 +23,17 @@ Namespace LanbeLor
                 Exit Function
             End If
 
-            Dim frmGift As New GiftCardForm
-            If MachineConfig.Current.EnableGiftCardUI Then
-                frmGift.Action = GiftCardForm.GiftCardFormAction.All
-            Else
-                frmGift.Action = GiftCardForm.GiftCardFormAction.CheckBalance
-            End If
-            ' session is late-bound, so Register.ID is resolved only at run time.
-            frmGift.RegisterId = CInt(session.Register.ID)
-            ' Blocks until the window closes, so focus returns afterwards.
-            frmGift.ShowDialog()
+            Using frmGift As New GiftCardForm
+                If MachineConfig.Current.EnableGiftCardUI Then
+                    frmGift.Action = GiftCardForm.GiftCardFormAction.All
+                Else
+                    frmGift.Action = GiftCardForm.GiftCardFormAction.CheckBalance
+                End If
+                ' session is late-bound, so Register.ID is resolved only at run time.
+                frmGift.RegisterId = CInt(session.Register.ID)
+                ' Blocks until the window closes, so focus returns afterwards.
+                frmGift.ShowDialog()
+            End Using
 
             HookUtils.SetFocusToRMS()
         End Function

@@ -60,13 +60,14 @@ Namespace LanbeLor
         End Sub
 
         Public Overrides Function ShowConfigUI(ByVal parent As Form) As DialogResult
-            Dim dlg As RMSConfig = New RMSConfig()
+            Using dlg As RMSConfig = New RMSConfig()
 
-            If parent Is Nothing Then
-                Return dlg.ShowDialog()
-            End If
+                If parent Is Nothing Then
+                    Return dlg.ShowDialog()
+                End If
 
-            Return dlg.ShowDialog(parent)
+                Return dlg.ShowDialog(parent)
+            End Using
 
         End Function
 #End Region
@@ -146,6 +147,7 @@ Namespace LanbeLor
                 count += 1
             End If
             regKey.SetValue("Count", CStr(count))
+            regKey.Close()
         End Sub
 
         Public Shared Function RemoveCoreHooks() As Object
@@ -156,15 +158,16 @@ Namespace LanbeLor
             Dim hookIsNew As Boolean
 
             Dim hookRegKey As RegistryKey = Nothing
-            ' An existing entry is found by ObjectName, so each hook object is registered once
-            ' however often this runs.
+            ' An existing entry is found by non-empty ObjectName, so each hook object is registered
+            ' once however often this runs.
             For Each keyName As String In regKey.GetSubKeyNames
                 Dim tempKey As RegistryKey = regKey.OpenSubKey(keyName, True)
-                If CStr(tempKey.GetValue("ObjectName", "")) = ObjectName Then
+                If ObjectName <> "" AndAlso CStr(tempKey.GetValue("ObjectName", "")) = ObjectName Then
                     hookRegKey = tempKey
                     hookIsNew = False
                     Exit For
                 End If
+                tempKey.Close()
             Next
             If IsNothing(hookRegKey) Then
                 ' Slots are named by three-digit index, so 5 gives 005. CreateSubKey opens the key
@@ -179,6 +182,7 @@ Namespace LanbeLor
                 .SetValue("HookType", HookType)
                 .SetValue("ObjectName", ObjectName)
                 .SetValue("Parameter", Parameter)
+                .Close()
             End With
 
             Return hookIsNew
@@ -211,18 +215,23 @@ Namespace LanbeLor
                         destRegKey.SetValue("HookType", orgRegKey.GetValue("HookType"))
                         destRegKey.SetValue("ObjectName", orgRegKey.GetValue("ObjectName"))
                         destRegKey.SetValue("Parameter", orgRegKey.GetValue("Parameter"))
+                        destRegKey.Close()
                     End If
                     destKeyNum += 1
                 End If
+                orgRegKey.Close()
             Next
 
             ' Count drops by one for each removed entry.
             regKey.SetValue("Count", CStr(newCount))
 
+            ' Slots from destKeyNum up to 029 get blank entries. An empty ObjectName matches no
+            ' subkey, so each call blanks its own slot.
             While destKeyNum <= 29
-                AddHook(regKey, destKeyNum, vbNullString, vbNullString, "0", vbNullString, "0")
+                AddHook(regKey, destKeyNum, "", "", "0", "", "0")
                 destKeyNum += 1
             End While
+            regKey.Close()
         End Sub
 
     End Class

@@ -729,6 +729,8 @@ Namespace LanbeLor
                             cline.DiscountSource = DiscountSource.None
                         End If
                         posTransactionInfo.OrderLines.Add(cline)
+                        ' bought keeps one slot per cached line, the appended one included.
+                        ReDim Preserve bought(posTransactionInfo.OrderLines.Count)
                     End If
                 End If
             Next
@@ -993,12 +995,17 @@ Namespace LanbeLor
             i = 1
             entry = Nothing
             Do While i <= transaction.Entries.Count
-                If transaction.Entries(i).Item.ItemLookupCode = ShipServiceLookupCode Then
+                If String.Compare(transaction.Entries(i).Item.ItemLookupCode, ShipServiceLookupCode, StringComparison.OrdinalIgnoreCase) = 0 Then
                     entry = transaction.Entries(i)
                     Exit Do
                 End If
                 i += 1
             Loop
+
+            ' Without a shipping charge entry there is nothing to discount.
+            If entry Is Nothing Then
+                Exit Sub
+            End If
 
             'set the price and subtract the Order level discount
             entry.SetPrice(entry.FullPrice - totalDiscount)

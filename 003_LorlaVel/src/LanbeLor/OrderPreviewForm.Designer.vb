@@ -9,6 +9,7 @@ Partial Class OrderPreviewForm
         If disposing AndAlso components IsNot Nothing Then
             components.Dispose()
         End If
+        If disposing AndAlso _boldFont IsNot Nothing Then _boldFont.Dispose()
         MyBase.Dispose(disposing)
     End Sub
 

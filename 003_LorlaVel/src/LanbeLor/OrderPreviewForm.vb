@@ -16,6 +16,8 @@ Public Class OrderPreviewForm
     ''' calculation.
     ''' </summary>
     Dim handleResize As Boolean = False
+    ''' <summary>The one bold font of the discounted rows, made at Load and disposed with the form.</summary>
+    Private _boldFont As Font
     Private Sub lbEntry_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles lbEntry.Resize
         If handleResize Then
             ' Description takes whatever width the other six columns leave, less 3 pixels. With
@@ -35,6 +37,7 @@ Public Class OrderPreviewForm
             lbEntry.Columns("Price").Width + lbEntry.Columns("Discount").Width + lbEntry.Columns("ExtendedPrice").Width + lbEntry.Columns("Tax").Width + 3))
 
         Dim total As Decimal = 0.0
+        _boldFont = New Font(Me.Font, FontStyle.Bold)
         If Items IsNot Nothing Then
             For Each li As OrderLine In Items
                 Dim rowIndex As Integer = lbEntry.Rows.Add
@@ -42,7 +45,7 @@ Public Class OrderPreviewForm
                 Dim entryFont As Font = Me.Font
                 If (li.DiscountAmount > 0D) Then
                     hasDiscount = True
-                    entryFont = New Font(Me.Font, FontStyle.Bold)
+                    entryFont = _boldFont
                 End If
                 Dim L1 As String = ""
                 Dim ol As OrderLine = li
@@ -113,7 +116,7 @@ Public Class OrderPreviewForm
                 ' Only positive order discounts get a row.
                 If od.Discount > 0D Then
                     Dim rowIndex As Integer = lbEntry.Rows.Add
-                    Dim odFont As New Font(Me.Font, FontStyle.Bold)
+                    Dim odFont As Font = _boldFont
                     lbEntry.Rows(rowIndex).Cells("Description").Value = "Order Level Discount"
                     lbEntry.Rows(rowIndex).Cells("Description").Style.Font = odFont
 

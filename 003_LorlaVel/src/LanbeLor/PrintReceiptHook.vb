@@ -48,16 +48,18 @@ Namespace LanbeLor
                                 salesTrans.EntityMapper.Save(salesTrans)
                             End If
                             ' Writes one LoyaltyBalance row per balance, keyed to the sale id; an
-                            ' empty list writes none.
-                            For Each balance As OrderBalance In posTrans.Info.Balances
-                                Dim balanceEntry As LoyaltyBalance = BusinessRegistry.Factory.CreateEntity(Of LoyaltyBalance)()
-                                balanceEntry.TransactionNumber = salesTrans.Id
-                                balanceEntry.ProductEvtId = balance.ItemId
-                                balanceEntry.Action = balance.Action
-                                balanceEntry.Value = balance.Value
-                                balanceEntry.LookupCode = balance.LookupCode
-                                balanceEntry.EntityMapper.Save(balanceEntry)
-                            Next
+                            ' empty list, or no transaction info, writes none.
+                            If Not posTrans Is Nothing Then
+                                For Each balance As OrderBalance In posTrans.Info.Balances
+                                    Dim balanceEntry As LoyaltyBalance = BusinessRegistry.Factory.CreateEntity(Of LoyaltyBalance)()
+                                    balanceEntry.TransactionNumber = salesTrans.Id
+                                    balanceEntry.ProductEvtId = balance.ItemId
+                                    balanceEntry.Action = balance.Action
+                                    balanceEntry.Value = balance.Value
+                                    balanceEntry.LookupCode = balance.LookupCode
+                                    balanceEntry.EntityMapper.Save(balanceEntry)
+                                Next
+                            End If
                             ' Complete is reached only when every save above succeeded.
                             dataAccess.Complete()
                         End Using

@@ -92,6 +92,7 @@ Public Class RMSConfig
         ' Stored as an Int32, which is written as a DWORD. The Load handler casts it straight back
         ' to HookList.
         reg.SetValue(RegValueHooks, CInt(newHooks))
+        reg.Close()
 
         Me.DialogResult = Windows.Forms.DialogResult.OK
         Me.Close()
@@ -104,12 +105,13 @@ Public Class RMSConfig
         ' key.
         Dim reg As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(RmsAppUserHive)
         reg.SetValue(RegKeyTransactionWebStatusFilename, status)
+        reg.Close()
     End Sub
 
     Private Sub RMSConfig_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim regKey As Object
-        ' Any registry failure is swallowed and the form still opens. If it happens before the
-        ' default above is set, InstalledHooks stays 0 and every picture stays unchecked.
+        ' A registry failure is reported and the form opens with OK disabled, since InstalledHooks
+        ' may not hold the saved choice and OK would save it and remove the module buttons.
         Try
             Dim reg As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(RegKeySettings)
             regKey = reg.GetValue(RegValueHooks)
@@ -118,6 +120,7 @@ Public Class RMSConfig
             ' including a saved 0.
             InstalledHooks = HookList.Director + HookList.Discounting + HookList.CustomerView + HookList.GiftCards + HookList.Shipping
             If reg.GetValue(RegValueHooks) IsNot Nothing Then InstalledHooks = CType(regKey, HookList)
+            reg.Close()
 
             If (InstalledHooks And HookList.Director) = HookList.Director Then
                 Me.chkDirector.Image = My.Resources.Director_Checked
@@ -135,8 +138,9 @@ Public Class RMSConfig
                 Me.chkShipping.Image = My.Resources.Shipping_Checked
             End If
 
-        Catch
-            'reg Nothing yet, lets look later
+        Catch ex As Exception
+            MessageBox.Show("The saved configuration could not be read: " & ex.Message, "GARLAVEXRetail RMS Configuration", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            btnOK.Enabled = False
         End Try
     End Sub
 

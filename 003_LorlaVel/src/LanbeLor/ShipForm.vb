@@ -191,7 +191,8 @@ Public Class ShipForm
 
         Dim wsShip As New GARLAVEX.RetailFramework.Services.ShipService()
 
-        lblStatusMessage.Visible = False
+        ' This runs on the worker thread, so the label is hidden on the UI thread.
+        Me.Invoke(New MethodInvoker(Sub() lblStatusMessage.Visible = False))
 
         Try
             Dim loadedCustomer As Customer = _
@@ -231,6 +232,8 @@ Public Class ShipForm
             MessageBox.Show(tae.GetType().Name + ":" + tae.Message)
         Catch ex As Exception
             Logger.LogException(LogCategory.Exception, ex, "RefreshShipServices")
+            ' Rethrown, so that RunWorkerCompleted shows the error instead of an empty list.
+            Throw
         End Try
 
         Return Nothing
@@ -419,7 +422,8 @@ Public Class ShipForm
     End Sub
 
     Private Sub lbShipService_DoubleClick(sender As Object, e As System.EventArgs) Handles lbShipService.DoubleClick
-        CompleteAndClose()
+        ' The same rule as OK's: a service must be selected.
+        If btnOK.Enabled Then CompleteAndClose()
     End Sub
 
     Private Sub btnMakePrimary_Click(sender As System.Object, e As System.EventArgs) Handles btnMakePrimary.Click
@@ -706,7 +710,7 @@ Public Class ShipForm
         If e.Cancelled Then
             Dim result As DialogResult = _
                 MessageBox.Show( _
-                "The customer synchronization was cancelled.\n\nUntil this customer has been synchronized with GARLAVEXRetail Director, shipping will not be available.  Do you want to synchronize this customer now?" _
+                "The customer synchronization was cancelled." & vbCrLf & vbCrLf & "Until this customer has been synchronized with GARLAVEXRetail Director, shipping will not be available.  Do you want to synchronize this customer now?" _
                 , "GARLAVEXRetail Shipping" _
                 , MessageBoxButtons.YesNo _
                 , MessageBoxIcon.Question _
@@ -719,7 +723,7 @@ Public Class ShipForm
             Dim result As DialogResult = _
                 MessageBox.Show( _
                   String.Format(
-                    "The customer synchronization failed.  Error: {0}\n\nUntil this customer has been synchronized with GARLAVEXRetail Director, shipping will not be available.  Do you want to synchronize this customer now?" _
+                    "The customer synchronization failed.  Error: {0}" & vbCrLf & vbCrLf & "Until this customer has been synchronized with GARLAVEXRetail Director, shipping will not be available.  Do you want to synchronize this customer now?" _
                     , e.Error.Message) _
                   , "GARLAVEXRetail Shipping" _
                   , MessageBoxButtons.YesNo _

@@ -105,5 +105,11 @@ Public Class SubmitLoyaltyAsync
 
     End Sub
 
+    Private Sub SubmitLoyaltyAsync_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles Me.FormClosing
+        ' Cancel (a DialogResult button) would close the dialog while the submit goes on; it waits
+        ' for the worker instead, so that its result tells whether the balances were submitted.
+        If bwSubmit.IsBusy Then e.Cancel = True
+    End Sub
+
 End Class
 End Namespace

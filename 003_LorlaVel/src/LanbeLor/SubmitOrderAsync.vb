@@ -59,6 +59,11 @@ Public Class SubmitOrderAsync
                 Dim principal As New Security.Principal.WindowsPrincipal(Security.Principal.WindowsIdentity.GetCurrent)
                 cashier = principal.Identity.Name
             End If
+            ' Cancel pressed before this point sends no order.
+            If bgw.CancellationPending Then
+                e.Cancel = True
+                Return
+            End If
             os.SubmitOrder(cashier, Order)
 
             ' Set only after SubmitOrder returns, so an error from the compliance check still
@@ -128,9 +133,14 @@ Public Class SubmitOrderAsync
     Private Sub btnCancel_Click(sender As System.Object, e As System.EventArgs) Handles btnCancel.Click
         Me.bwCompliance.CancelAsync()
         Me.btnCancel.Enabled = False
-        ' Closes at once; the worker keeps running, so the order may still be submitted after
-        ' Cancel.
+        ' Closes once the worker has stopped (see FormClosing), so OrderSubmitted tells whether the
+        ' order was sent.
         Me.Close()
+    End Sub
+
+    Private Sub SubmitOrderAsync_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles Me.FormClosing
+        ' While the worker runs the dialog stays open; RunWorkerCompleted closes it with the result.
+        If bwCompliance.IsBusy Then e.Cancel = True
     End Sub
 End Class
 End Namespace

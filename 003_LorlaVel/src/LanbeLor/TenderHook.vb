@@ -282,16 +282,16 @@ Namespace LanbeLor
                             MessageBoxButtons.OK, MessageBoxIcon.Information)
                     End If
                 End If
+            End If
 
-                If Not (BusinessString.IsNullOrEmpty(salesTxn.ShippingTaxGroupCode)) Then
-                    shippingTaxGroup = BusinessRegistry.Factory.LoadByDomainId(Of TaxGroup)(salesTxn.ShippingTaxGroupCode)
-                    If (shippingTaxGroup Is Nothing) Then
-                        MessageBox.Show(String.Format("The shipping charge in this transaction was associated with an item tax " & _
-                            "(Code '{0}'), which no longer exists.  If you complete this void, " & _
-                            "you may be returning a different amount of tax than was originally " & _
-                            "charged.", salesTxn.ShippingTaxGroupCode), "GARLAVEXRetail POS Enhancement Pack", _
-                            MessageBoxButtons.OK, MessageBoxIcon.Information)
-                    End If
+            If Not (BusinessString.IsNullOrEmpty(salesTxn.ShippingTaxGroupCode)) Then
+                shippingTaxGroup = BusinessRegistry.Factory.LoadByDomainId(Of TaxGroup)(salesTxn.ShippingTaxGroupCode)
+                If (shippingTaxGroup Is Nothing) Then
+                    MessageBox.Show(String.Format("The shipping charge in this transaction was associated with an item tax " & _
+                        "(Code '{0}'), which no longer exists.  If you complete this void, " & _
+                        "you may be returning a different amount of tax than was originally " & _
+                        "charged.", salesTxn.ShippingTaxGroupCode), "GARLAVEXRetail POS Enhancement Pack", _
+                        MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End If
             End If
 

@@ -190,7 +190,9 @@ Namespace LanbeLor
         End If
       Next
 
-      For Each itm In transaction.Entries
+      ' Walks the entries from the last, since a shipping service entry is removed on the way.
+      For i As Integer = transaction.Entries.Count To 1 Step -1
+        Dim itm As Object = transaction.Entries(i)
         If String.Compare(itm.Item.ItemLookupCode, "EVTSHIPSERVICE", StringComparison.OrdinalIgnoreCase) = 0 Then
           ' Remove any existing shipping service products
           transaction.Entries.Remove(itm)

@@ -280,10 +280,12 @@ Public Class ApplyCoupons
         e.Handled = False
 
         ' KeyPreview lets the form see Escape before the focused control. During a lookup it
-        ' aborts the service call, and otherwise it cancels the dialog.
+        ' aborts the service call, and the next lookup makes a new client; otherwise it cancels the
+        ' dialog.
         If e.KeyChar = Chr(Keys.Escape) Then
             If _runningAsync = True Then
                 Svc.Abort()
+                _svc = Nothing
             Else
                 Me.DialogResult = DialogResult.Cancel
                 Me.Close()

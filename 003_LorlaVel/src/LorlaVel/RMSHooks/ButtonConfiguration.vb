@@ -19,7 +19,8 @@ Public Class ButtonConfiguration
         Dim button As New RMSButton
         Dim mapper As DBEntityMapper = DBEntityMapper.GetMapper(Of RMSButton)
         Dim command As String
-        For Each Item As RMSButton In buttons
+        ' Walks a copy, since a deleted button leaves the list too.
+        For Each Item As RMSButton In buttons.ToArray()
 
             ' The command is lowercased so the matches below ignore case. A web command matches
             ' when it uses http or https and mentions lorlavel.com, or is RMSConfig's Director link.
@@ -31,6 +32,7 @@ Public Class ButtonConfiguration
             Or ((command.Contains("http://") Or command.Contains("https://")) And command.Contains("lorlavel.com")) _
             Or command = "https://director.example" Then
                 mapper.DeleteEntity(Item, False)
+                buttons.Remove(Item)
             End If
 
         Next
@@ -44,6 +46,7 @@ Public Class ButtonConfiguration
         For Each Item As RMSButton In buttons
             mapper.DeleteEntity(Item, False)
         Next
+        buttons.Clear()
 
     End Sub
 

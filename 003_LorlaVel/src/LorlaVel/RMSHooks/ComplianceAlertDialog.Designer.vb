@@ -50,7 +50,7 @@ Partial Class ComplianceAlertDialog
         '
         'btnLevel
         '
-        Me.btnLevel.DialogResult = System.Windows.Forms.DialogResult.Ignore
+        Me.btnLevel.DialogResult = System.Windows.Forms.DialogResult.None
         Me.btnLevel.Location = New System.Drawing.Point(434, 150)
         Me.btnLevel.Name = "btnLevel"
         Me.btnLevel.Size = New System.Drawing.Size(102, 40)

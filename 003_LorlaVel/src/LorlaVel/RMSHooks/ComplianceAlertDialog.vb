@@ -44,9 +44,9 @@ Public Class ComplianceAlertDialog
         'update the labels below to show the failure details
         Dim reportEntry = DirectCast(lbFailures.SelectedItem, ComplianceProblemReport)
 
-        ' Any entry with an Issues list shows placeholders, but Details is enabled only when that
-        ' list has items.
-        If reportEntry.Issues IsNot Nothing Then
+        ' An entry with issues shows placeholders and enables Details; any other shows its own
+        ' area, key and error code.
+        If reportEntry.Issues IsNot Nothing AndAlso reportEntry.Issues.Count > 0 Then
             txtComplianceArea.Text = "Compliance Issue"
             txtKeyField.Text = "See details..."
             txtErrorCode.Text = "See details..."
@@ -84,8 +84,7 @@ Public Class ComplianceAlertDialog
 
             'show the dialog and if OK, save the changes and continue
             Dim result = levelDialog.ShowDialog(Me)
-            ' The button's Ignore result is set before this handler runs. So unless the settings
-            ' are accepted, the dialog still closes with Ignore.
+            ' Unless the settings are accepted, the dialog stays open.
             If result = DialogResult.OK Then
                 _currentOrder.ComplianceLevel = levelDialog.Level
                 ' Retry closes this dialog so the caller can resubmit with the new level.

@@ -183,6 +183,8 @@ Public Class EmailRegistration
                 "lorlaVel POS Connector", _
                  MessageBoxButtons.OK, _
                  MessageBoxIcon.Exclamation)
+            HideProgressBar.Invoke()
+            SetSaveButtonState()
 
             Return
         ElseIf e.Result.GetLength(0) = 1 Then
@@ -191,14 +193,16 @@ Public Class EmailRegistration
             Me.Close()
             Return
         Else
-            ' Several customers share the address. Cancel returns and leaves this dialog open. A
-            ' picked existing customer gets the group joins. Otherwise a new customer is created
-            ' for the typed address.
+            ' Several customers share the address. Cancel returns and leaves this dialog open for
+            ' another try. A picked existing customer gets the group joins. Otherwise a new customer
+            ' is created for the typed address.
             Using dup As New DuplicateCustomerResolution
                 dup.DuplicateCustomers = New List(Of Customer)(e.Result)
                 dup.ShowLoadButton = True
                 'Show ResolvedCustomer with duplicate set of customers
                 If dup.ShowDialog(Me) = Windows.Forms.DialogResult.Cancel Then
+                    HideProgressBar.Invoke()
+                    SetSaveButtonState()
                     Return
                 End If
 
@@ -251,6 +255,7 @@ Public Class EmailRegistration
 
     Private Sub ProcessCompletedSaveCustomer(ByVal sender As Object, ByVal e As SaveCustomerCompletedEventArgs)
         If e.Cancelled Then
+            HideProgressBar.Invoke()
             SetSaveButtonState()
 
             Return
@@ -328,6 +333,16 @@ Public Class EmailRegistration
                                         "lorlaVel POS Connector", _
                                         MessageBoxButtons.OK, _
                                         MessageBoxIcon.Exclamation)
+            HideProgressBar.Invoke()
+            SetSaveButtonState()
+            Return
+        End If
+
+        If e.Result Is Nothing Then
+            MessageBox.Show("The quick-set customer was not found in lorlaVel.", _
+                            "lorlaVel POS Connector", _
+                            MessageBoxButtons.OK, _
+                            MessageBoxIcon.Exclamation)
             HideProgressBar.Invoke()
             SetSaveButtonState()
             Return

@@ -35,6 +35,7 @@ Public Class EmailRegistrationHookImpl
 
         ' Focus goes back to RMS on both paths.
         RMSHelpers.SetFocusToRMS()
+        Return True
 
     End Function
 

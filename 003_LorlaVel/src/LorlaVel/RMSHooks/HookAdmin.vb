@@ -55,6 +55,7 @@ Public Class HookAdmin
 
         ' Count is stored as a string and read back with CInt.
         hookKey.SetValue("Count", CStr(hooks))
+        hookKey.Close()
 
     End Sub
 
@@ -78,6 +79,7 @@ Public Class HookAdmin
                 wasAdded = False
                 Exit For
             End If
+            subKey.Close()
         Next
 
         If (IsNothing(hook)) Then
@@ -90,6 +92,7 @@ Public Class HookAdmin
         hook.SetValue("HookType", HookType)
         hook.SetValue("ObjectName", ObjectName)
         hook.SetValue("Parameter", Parameter)
+        hook.Close()
 
         Return wasAdded
 
@@ -125,9 +128,11 @@ Public Class HookAdmin
                     appKey.SetValue("HookType", applicationKey.GetValue("HookType"))
                     appKey.SetValue("ObjectName", applicationKey.GetValue("ObjectName"))
                     appKey.SetValue("Parameter", applicationKey.GetValue("Parameter"))
+                    appKey.Close()
                 End If
                 index = index + 1
             End If
+            applicationKey.Close()
         Next
         ' Clamped so Count never goes below zero.
         hookKey.SetValue("Count", CStr(Math.Max(hooks, 0)))
@@ -138,6 +143,7 @@ Public Class HookAdmin
             AddHook(hookKey, index, "", "", "0", "", "0")
             index = index + 1
         End While
+        hookKey.Close()
 
     End Sub
  

@@ -54,9 +54,8 @@ Public Class LoyaltyReturnForm
             Me.DialogResult = Windows.Forms.DialogResult.None
             Exit Sub
         End If
-        ' _returnedPoints is an Integer, so the parsed Decimal is converted on return and the
-        ' range check sees the converted whole number.
-        If Not Decimal.TryParse(txtPointsReturned.Text, _returnedPoints) _
+        ' _returnedPoints is an Integer, so only a whole number within its range parses.
+        If Not Integer.TryParse(txtPointsReturned.Text, Globalization.NumberStyles.Number, Nothing, _returnedPoints) _
                 OrElse (_maximumPoints >= 0 AndAlso (_returnedPoints < 0 OrElse _returnedPoints > _maximumPoints)) _
                 OrElse (_maximumPoints < 0 AndAlso (_returnedPoints > 0 OrElse _returnedPoints < _maximumPoints)) Then
             MessageBox.Show(String.Format("Points returned must be an integer number between 0 and {0}.", _maximumPoints), "lorlaVel POS Connector", MessageBoxButtons.OK, MessageBoxIcon.Warning)

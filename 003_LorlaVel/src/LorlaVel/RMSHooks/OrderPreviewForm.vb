@@ -9,6 +9,8 @@ Public Class OrderPreviewForm
     ''' the columns alone.
     ''' </summary>
     Dim handleResize As Boolean = False
+    ''' <summary>The one bold font of the discounted rows, made at Load and disposed with the form.</summary>
+    Private _boldFont As Font
 
 #Region " Private Members "
     Private _cart As CartResponseDto
@@ -49,6 +51,7 @@ Public Class OrderPreviewForm
         Dim newRow As Integer
         Dim descriptionText As String
         Dim lineTotal As Decimal
+        _boldFont = New Font(Font, FontStyle.Bold)
         For Each line In _cart.Lines
             newRow = lbEntry.Rows.Add()
             Dim discountApplied As Boolean = False
@@ -57,7 +60,7 @@ Public Class OrderPreviewForm
             ' Bold only when the two discounts sum above zero.
             If line.Discount + line.OrderDiscount > 0 Then
                 discountApplied = True
-                lineFont = New Font(Font, FontStyle.Bold)
+                lineFont = _boldFont
             End If
 
             descriptionText = ""

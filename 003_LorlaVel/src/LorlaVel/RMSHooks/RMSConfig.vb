@@ -109,6 +109,7 @@ Public Class RMSConfig
         Dim key As RegistryKey = Registry.LocalMachine.CreateSubKey(RegKeySettings)
         ' Stored as an integer; the Load handler casts it straight back to HookList.
         key.SetValue(RegValueHooks, CInt(hooks))
+        key.Close()
 
         'Remember gift card support.
         HookUserSettings.Current.EnableGiftCardSupport = (InstalledHooks And HookList.GiftCards) = HookList.GiftCards
@@ -135,6 +136,7 @@ Public Class RMSConfig
         ' Written under HKEY_LOCAL_MACHINE, so it applies machine-wide.
         rk = Registry.LocalMachine.CreateSubKey(rmsRegistryKey)
         rk.SetValue(RegKeyTransactionWebStatusFilename, rmsStatusFile)
+        rk.Close()
     End Sub
 
     Private Sub RMSConfig_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -152,9 +154,9 @@ Public Class RMSConfig
 			If key.GetValue(RegValueHooks) IsNot Nothing Then
 				Me.InstalledHooks = CType(value, HookList)
 			End If
+			key.Close()
 
 			' Boxes start unticked in the designer and are only ever ticked here, never cleared.
-			' Any exception is swallowed below, which can leave some boxes set and others not.
 			If (Me.InstalledHooks And HookList.Director) = HookList.Director Then
 				Me.cbDirector.Checked = True
 			End If
@@ -178,8 +180,11 @@ Public Class RMSConfig
 			If (Me.InstalledHooks And HookList.EmailRegistration) = HookList.EmailRegistration Then
 				Me.cbEmailRegistration.Checked = True
 			End If
-		Catch
-			'Do nothing 
+		Catch ex As Exception
+			' Without the saved choice, OK would save unticked boxes and remove the buttons and
+			' hooks installed before, so it is disabled.
+			MessageBox.Show("The saved configuration could not be read: " & ex.Message, "lorlaVel POS Connector for RMS", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+			Me.btnOK.Enabled = False
 		End Try
 
     End Sub

@@ -146,7 +146,8 @@ Public Class ShippingHookImpl
     ''' </summary>
     Private Sub SetShipping()
         Dim returnedStatus As Integer
-        For Each oRow In Session.Transaction.Entries()
+        ' Walks a copy of the lines, since a ship service line is removed on the way.
+        For Each oRow In Enumerable.Cast(Of Object)(Session.Transaction.Entries()).ToList()
             ' Lines with zero quantity purchased are neither removed nor changed.
             If oRow.QuantityPurchased = 0 Then
                 Continue For
