@@ -256,13 +256,13 @@ Public Class GARLAVEXStatusWindowImpl
 			sb.Append("<col width=""12%""/><col width=""21%"" /><col width=""12%""/><col width=""21%"" /><col width=""12%""/><col width=""21%"" />")
 			' The loop index is the row; row r shows fields r, r+6 and r+12, so row 2 shows fields
 			' 2, 8 and 14, and fields 12 to 17 form the loyalty column.
-			For col As Integer = 0 To 5
+			For row As Integer = 0 To 5
 				sb.Append("<tr>")
 
 				'1 Row will have 3 columns, each with a label spanning 2 cells
-				sb.AppendFormat("<td class=""labelCell"">{0}</td><td class=""{2}"">{1}</td>", EncodeText(labels(col)), EncodeText(GetFormattedValue(col)), HttpUtility.HtmlAttributeEncode(classNames(col)))
-				sb.AppendFormat("<td class=""labelCell"">{0}</td><td class=""{2}"">{1}</td>", EncodeText(labels(col + 6)), EncodeText(GetFormattedValue(col + 6)), HttpUtility.HtmlAttributeEncode(classNames(col + 6)))
-				sb.AppendFormat("<td class=""labelCell"">{0}</td><td class=""{2}"">{1}</td>", EncodeText(labels(col + 12)), EncodeText(GetFormattedValue(col + 12)), HttpUtility.HtmlAttributeEncode(classNames(col + 12)))
+				sb.AppendFormat("<td class=""labelCell"">{0}</td><td class=""{2}"">{1}</td>", EncodeText(labels(row)), EncodeText(GetFormattedValue(row)), HttpUtility.HtmlAttributeEncode(classNames(row)))
+				sb.AppendFormat("<td class=""labelCell"">{0}</td><td class=""{2}"">{1}</td>", EncodeText(labels(row + 6)), EncodeText(GetFormattedValue(row + 6)), HttpUtility.HtmlAttributeEncode(classNames(row + 6)))
+				sb.AppendFormat("<td class=""labelCell"">{0}</td><td class=""{2}"">{1}</td>", EncodeText(labels(row + 12)), EncodeText(GetFormattedValue(row + 12)), HttpUtility.HtmlAttributeEncode(classNames(row + 12)))
 				sb.Append("</tr>")
 			Next
 			sb.Append("</table>")
@@ -326,27 +326,27 @@ Public Class GARLAVEXStatusWindowImpl
 
 			Dim metaDataCssClass As String
 			'From the metadata file, determine the labels
-			For Each f As FieldMetaData In metadata.FieldMetaDataArray
-				Dim fieldId As Integer = f.FieldId
+			For Each field As FieldMetaData In metadata.FieldMetaDataArray
+				Dim fieldId As Integer = field.FieldId
 				' Ids above 17 have no grid cell and are skipped; a negative id throws and ends in
 				' the not-available message.
 				If fieldId > 17 Then Continue For
-				labels(fieldId) = f.Label.ToString
+				labels(fieldId) = field.Label.ToString
 
 				'Metadata lets you define CssClass in the XML file, but you can
 				'override that in code.  This code lets you hook into that process
 				'without needing to change the metadata file.
-				If Not String.IsNullOrEmpty(f.CssClass) Then classNames(fieldId) = f.CssClass
-				metaDataCssClass = GetCssClass(f.PropertyName)
+				If Not String.IsNullOrEmpty(field.CssClass) Then classNames(fieldId) = field.CssClass
+				metaDataCssClass = GetCssClass(field.PropertyName)
 				'bugbug: metadata does not provide a good way to specify an override
 				'css class  we need to have metadata with empty cssclass in any case,
 				'even though this code may overwrite it.
 				If Not String.IsNullOrEmpty(metaDataCssClass) Then classNames(fieldId) = metaDataCssClass
 
-				formats(fieldId) = f.Format
+				formats(fieldId) = field.Format
 
 				'From the metadata file, determine the corresponding values
-				Dim value As Object = GetProperty(f.PropertyName)
+				Dim value As Object = GetProperty(field.PropertyName)
 				' Fields without a metadata entry or with a Nothing value stay Nothing and render
 				' as blank cells.
 				If value IsNot Nothing Then
@@ -452,8 +452,8 @@ Public Class GARLAVEXStatusWindowImpl
 
 				' Any public Customer property with the requested name is returned here, so the
 				' cases below are only reached for names Customer does not have as properties.
-				Dim p As PropertyInfo = cust.GetType.GetProperty(chunks(1))
-				If p IsNot Nothing Then Return p.GetGetMethod(True).Invoke(GetTransInfo.LoadedCustomer, New Object(-1) {})
+				Dim customerProperty As PropertyInfo = cust.GetType.GetProperty(chunks(1))
+				If customerProperty IsNot Nothing Then Return customerProperty.GetGetMethod(True).Invoke(GetTransInfo.LoadedCustomer, New Object(-1) {})
 
 				'the above code handles the simple case, but we want to handle stuff like
 				'adding Yes/No for boolean values and handle the lists

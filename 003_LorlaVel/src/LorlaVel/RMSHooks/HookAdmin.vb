@@ -27,34 +27,34 @@ Public Class HookAdmin
 
     Public Shared Sub SetCoreHooks()
         Dim hookKey As RegistryKey
-        Dim hooks As Integer
+        Dim hookCount As Integer
         hookKey = Registry.LocalMachine.OpenSubKey("Software\Microsoft\Retail Management System\Store Operations\Hooks", True)
-        hooks = CInt(hookKey.GetValue("Count"))
+        hookCount = CInt(hookKey.GetValue("Count"))
 
         ' AddHook returns True only when it creates a new subkey. Count therefore grows only for
         ' hooks not yet registered, and rerunning updates existing ones in place.
-        If AddHook(hookKey, hooks, "Start POS Hook", "lorlaVel RMS Hooks", "7", "LorlaVel.RMSComHooks.StartPOSHook", "1") Then
-            hooks = hooks + 1
+        If AddHook(hookKey, hookCount, "Start POS Hook", "lorlaVel RMS Hooks", "7", "LorlaVel.RMSComHooks.StartPOSHook", "1") Then
+            hookCount = hookCount + 1
         End If
 
-        If AddHook(hookKey, hooks, "InitializeTransaction Hook", "lorlaVel RMS Hooks", "6", "LorlaVel.RMSComHooks.InitializeTransactionHook", "1") Then
-            hooks = hooks + 1
+        If AddHook(hookKey, hookCount, "InitializeTransaction Hook", "lorlaVel RMS Hooks", "6", "LorlaVel.RMSComHooks.InitializeTransactionHook", "1") Then
+            hookCount = hookCount + 1
         End If
 
-        If AddHook(hookKey, hooks, "Tender Hook", "lorlaVel RMS Hooks", "2", "LorlaVel.RMSComHooks.TenderHook", "1") Then
-            hooks = hooks + 1
+        If AddHook(hookKey, hookCount, "Tender Hook", "lorlaVel RMS Hooks", "2", "LorlaVel.RMSComHooks.TenderHook", "1") Then
+            hookCount = hookCount + 1
         End If
 
-        If AddHook(hookKey, hooks, "PrintReceipt Hook", "lorlaVel RMS Hooks", "1", "LorlaVel.RMSComHooks.PrintReceiptHook", "1") Then
-            hooks = hooks + 1
+        If AddHook(hookKey, hookCount, "PrintReceipt Hook", "lorlaVel RMS Hooks", "1", "LorlaVel.RMSComHooks.PrintReceiptHook", "1") Then
+            hookCount = hookCount + 1
         End If
 
-        If AddHook(hookKey, hooks, "TenderEnd Hook", "lorlaVel RMS Hooks", "15", "LorlaVel.RMSComHooks.TenderEndHook", "1") Then
-            hooks = hooks + 1
+        If AddHook(hookKey, hookCount, "TenderEnd Hook", "lorlaVel RMS Hooks", "15", "LorlaVel.RMSComHooks.TenderEndHook", "1") Then
+            hookCount = hookCount + 1
         End If
 
         ' Count is stored as a string and read back with CInt.
-        hookKey.SetValue("Count", CStr(hooks))
+        hookKey.SetValue("Count", CStr(hookCount))
         hookKey.Close()
 
     End Sub
@@ -102,12 +102,12 @@ Public Class HookAdmin
 
         Dim hookKey As RegistryKey
         Dim applicationKey As RegistryKey
-        Dim hooks As Integer
+        Dim hookCount As Integer
         Dim index As Integer
         Dim objName As String
 
         hookKey = Registry.LocalMachine.OpenSubKey("Software\Microsoft\Retail Management System\Store Operations\Hooks", True)
-        hooks = CInt(hookKey.GetValue("Count"))
+        hookCount = CInt(hookKey.GetValue("Count"))
 
         index = 0
         ' Kept hooks are shifted down into the slots freed by removed ones. For example, with 000
@@ -118,7 +118,7 @@ Public Class HookAdmin
             objName = CStr(applicationKey.GetValue("ObjectName", ""))
 
             If objName.StartsWith("LanbeLor") Or objName.StartsWith("LorlaVel.RMSHooks") Or objName.StartsWith("LorlaVel.RMSComHooks") Then
-                hooks = hooks - 1
+                hookCount = hookCount - 1
             Else
 
                 If index <> CInt(subKeyName) Then
@@ -135,7 +135,7 @@ Public Class HookAdmin
             applicationKey.Close()
         Next
         ' Clamped so Count never goes below zero.
-        hookKey.SetValue("Count", CStr(Math.Max(hooks, 0)))
+        hookKey.SetValue("Count", CStr(Math.Max(hookCount, 0)))
 
         ' Slots from index up to 029 get blank entries. An empty ObjectName matches no subkey, so
         ' each call blanks slot index itself.

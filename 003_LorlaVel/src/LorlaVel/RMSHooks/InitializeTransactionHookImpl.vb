@@ -36,7 +36,7 @@ Public Class InitializeTransactionHookImpl
         End If
 
         Try
-            Dim st As DateTime = DateTime.Now
+            Dim startTime As DateTime = DateTime.Now
 
             If firstCall Then
                 Try
@@ -84,7 +84,7 @@ Public Class InitializeTransactionHookImpl
 				HookUtils.CompletingTransaction = True
             End If
 
-            LogProcessTime("InitializeTransactionHook", st)
+            LogProcessTime("InitializeTransactionHook", startTime)
         Catch ex As Exception
             Logger.LogException(LogCategory.Hook, ex, "InitializeTransactionHook")
             RMSHelpers.DisplayMessageBox("lorlaVel Hook Initialization Error", ex.Message, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)

@@ -10,8 +10,8 @@ Public Class MultiStoreReturnHookImpl
     Public Function Process() As Boolean
         Try
             ' Using disposes the dialog once it closes.
-            Using MultiStoreReturn As New MultiStoreReturn(HookUtils.OrderProcessingService, New POSConnector.RMS.RMSWrappers.POSSession(Me.Session))
-                RMSHelpers.DisplayDialog(MultiStoreReturn)
+            Using returnDialog As New MultiStoreReturn(HookUtils.OrderProcessingService, New POSConnector.RMS.RMSWrappers.POSSession(Me.Session))
+                RMSHelpers.DisplayDialog(returnDialog)
             End Using
             RMSHelpers.SetFocusToRMS()
             Return True

@@ -68,10 +68,10 @@ Public Class ShipServiceListBox
                 e.Graphics.DrawString(s, chargeFont, b, r.Right - textSize.Width, r.Bottom - textSize.Height)
                 textSize = e.Graphics.MeasureString(p.ShippingService.Name, serviceFont)
                 e.Graphics.DrawString(p.ShippingService.Name, serviceFont, b, r.Left, r.Bottom - textSize.Height)
-                Dim sizef2 As SizeF = e.Graphics.MeasureString(p.ShippingService.ShippingCarrier.Name, carrierFont)
+                Dim carrierTextSize As SizeF = e.Graphics.MeasureString(p.ShippingService.ShippingCarrier.Name, carrierFont)
                 ' textSize still holds the service name size, so the carrier name sits directly
                 ' above the service line.
-                e.Graphics.DrawString(p.ShippingService.ShippingCarrier.Name, carrierFont, b, r.Left, r.Bottom - (textSize.Height + sizef2.Height))
+                e.Graphics.DrawString(p.ShippingService.ShippingCarrier.Name, carrierFont, b, r.Left, r.Bottom - (textSize.Height + carrierTextSize.Height))
             End Using
         End If
         e.DrawFocusRectangle()

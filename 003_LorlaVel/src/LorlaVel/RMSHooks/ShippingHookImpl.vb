@@ -37,18 +37,16 @@ Public Class ShippingHookImpl
             productMapper = DBEntityMapper.GetMapper(Of RMSProduct)()
             product = DirectCast(productMapper.LoadByBusinessKey(RMSConnectorSettings.Current.ShipServiceLookupCode), RMSProduct)
             If product Is Nothing Then
-                Dim Message As Object = String.Format(
+                RMSHelpers.DisplayMessageBox(ShortConnectorTitle, String.Format(
                         "Product {0} must be created in RMS to track shipping charges before shipping can be processed.",
-                        RMSConnectorSettings.Current.ShipServiceLookupCode)
-                RMSHelpers.DisplayMessageBox(ShortConnectorTitle, Message, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        RMSConnectorSettings.Current.ShipServiceLookupCode), MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Return False
             End If
             product = DirectCast(productMapper.LoadByBusinessKey(RMSConnectorSettings.Current.TaxLookupCode), RMSProduct)
             If product Is Nothing Then
-                Dim Message As Object = String.Format(
+                RMSHelpers.DisplayMessageBox(ShortConnectorTitle, String.Format(
                         "Product {0} must be created in RMS to track shipping taxes before shipping can be processed.",
-                        RMSConnectorSettings.Current.TaxLookupCode)
-                RMSHelpers.DisplayMessageBox(ShortConnectorTitle, Message, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        RMSConnectorSettings.Current.TaxLookupCode), MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Return False
             Else
                 shippingItemsValidated = True
@@ -185,10 +183,9 @@ Public Class ShippingHookImpl
         ' line is reported here.
         Dim svcRow = CreateEntryIfNeeded(RMSConnectorSettings.Current.ShipServiceLookupCode, 1, GetTransInfo().ShippingPrice.ShippingCharge)
         If (svcRow Is Nothing) Then
-            Dim Message As Object = String.Format(
+            RMSHelpers.DisplayMessageBox(ShortConnectorTitle, String.Format(
                         "Product {0} was removed from RMS.  {0} must be created in RMS to track shipping charges before shipping can be processed.",
-                        RMSConnectorSettings.Current.ShipServiceLookupCode)
-            RMSHelpers.DisplayMessageBox(ShortConnectorTitle, Message, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        RMSConnectorSettings.Current.ShipServiceLookupCode), MessageBoxButtons.OK, MessageBoxIcon.Error)
 
             Exit Sub
         End If

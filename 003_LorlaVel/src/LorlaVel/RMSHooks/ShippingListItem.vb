@@ -8,8 +8,8 @@ Public Class ShippingListItem
     Public Overrides Function ToString() As String
         If _item Is Nothing Then Return "<New Shipping Address>"
         If TypeOf (_item) Is ShippingAddress Then
-            Dim a As ShippingAddress = CType(_item, ShippingAddress)
-            Return String.Format("{0} {1}, {2} {3}", a.Address1, a.City, a.State, a.ZipCode)
+            Dim address As ShippingAddress = CType(_item, ShippingAddress)
+            Return String.Format("{0} {1}, {2} {3}", address.Address1, address.City, address.State, address.ZipCode)
         End If
 
         ' A non-address item shows as an empty string.

@@ -36,14 +36,14 @@ Public Class TenderEndHookImpl
         giftCardTransList.Sort(AddressOf OrderByAction)
 
         'If there are gift card trans, then process it 
-        Using p As New GiftCardProcessing
+        Using processingDialog As New GiftCardProcessing
             ' Without a loaded customer, CustomerId is left at its default.
             If GetTransInfo().LoadedCustomer IsNot Nothing Then
-                p.CustomerId = GetTransInfo().LoadedCustomer.Id
+                processingDialog.CustomerId = GetTransInfo().LoadedCustomer.Id
             End If
-            p.TransList = giftCardTransList
+            processingDialog.TransList = giftCardTransList
             'PLCSS-626 Action Code occurs on active Dialog
-            RMSHelpers.DisplayDialog(p)
+            RMSHelpers.DisplayDialog(processingDialog)
         End Using
 
         Return True ' always signal success

@@ -4,13 +4,13 @@ Namespace LorlaVel.RMSHooks
 ''' state come through the constructors; amounts and flags are set afterwards.
 ''' </summary>
 Public Class TrxMergeLine
-    Public Sub New(lookupCode As String, externalKey As String, priceSource As Integer, quantity As Decimal, newLine As Boolean, taxAlongParentKey As String)
+    Public Sub New(lookupCode As String, externalKey As String, priceSource As Integer, quantity As Decimal, newLine As Boolean, tagAlongParentKey As String)
         Me.LookupCode = lookupCode
         Me.ExternalKey = externalKey
         Me.PriceSource = priceSource
         Me.Quantity = quantity
         Me.NewLine = newLine
-        Me.TagAlongParentKey = taxAlongParentKey
+        Me.TagAlongParentKey = tagAlongParentKey
     End Sub
 
     ''' <summary>
