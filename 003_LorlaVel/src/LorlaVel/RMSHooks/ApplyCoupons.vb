@@ -59,7 +59,7 @@ Public Class ApplyCoupons
         End Get
     End Property
 
-    Private Sub CouponSelectionForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+    Private Sub ApplyCoupons_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         If IsManager Then
             findButton.Enabled = RMSConnectorSettings.Current.ManagerFindCoupons
         Else

@@ -88,7 +88,7 @@ Public Class CalculateDiscountAsync
     ''' <summary>
     ''' The work starts as the form loads, so any input set after that is not used.
     ''' </summary>
-    Private Sub CalcDiscount_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub CalculateDiscountAsync_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         bwDiscount.RunWorkerAsync()
     End Sub
 
@@ -144,7 +144,7 @@ Public Class CalculateDiscountAsync
         Me.Close()
     End Sub
 
-    Private Sub bwCompliance_ProgressChanged(ByVal sender As Object, ByVal e As System.ComponentModel.ProgressChangedEventArgs) Handles bwDiscount.ProgressChanged
+    Private Sub bwDiscount_ProgressChanged(ByVal sender As Object, ByVal e As System.ComponentModel.ProgressChangedEventArgs) Handles bwDiscount.ProgressChanged
         Dim bw As BackgroundWorker = DirectCast(sender, BackgroundWorker)
         If Not bw.CancellationPending Then
             ' A report of 100 resets the bar, and any other value advances it by one step.

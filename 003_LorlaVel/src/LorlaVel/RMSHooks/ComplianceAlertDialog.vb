@@ -12,7 +12,7 @@ Public Class ComplianceAlertDialog
     Public Property IsManager As Boolean = False
     Public Property CurrentOrder As Order
 
-    Private Sub ComplianceErrorDialog_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub ComplianceAlertDialog_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         'If it's enabled for either, show the level change button
         If RMSConnectorSettings.Current.CashierOverrideCompliance = True OrElse (RMSConnectorSettings.Current.ManagerOverrideCompliance = True AndAlso IsManager = True) Then
             ' The cashier setting shows the button to everyone, while the manager setting shows it

@@ -62,7 +62,7 @@ Public Class DiscountsForm
     ''' <summary>The discounts the cashier excluded from the calculation; Exclude... rewrites it in place.</summary>
     Public Property ExcludedDiscounts As List(Of CartDiscountDto)
 
-    Private Sub bOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
+    Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
 
     End Sub
 
@@ -70,7 +70,7 @@ Public Class DiscountsForm
     ''' CalculatedCart must be set before the form is shown, because ShowDiscounts and the gift card
     ''' check read it without a null check.
     ''' </summary>
-    Private Sub DiscountSummaryForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub DiscountsForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' OK stays disabled while an order discount and a gift card sale are both in the cart, so
         ' the cashier must change coupons or cancel.
         If CheckForOrderDiscountsWithGiftCards() Then
@@ -117,40 +117,40 @@ Public Class DiscountsForm
 
         Dim bExistsBlock As Boolean = False
 
-        Dim aSb As New StringBuilder()
-        Dim cSb As New StringBuilder()
-        Dim lSb As New StringBuilder()
-        Dim pSb As New StringBuilder()
+        Dim discountText As New StringBuilder()
+        Dim couponText As New StringBuilder()
+        Dim loyaltyText As New StringBuilder()
+        Dim priceText As New StringBuilder()
 
         For Each appliedPrice As CartPriceDto In _calculatedCart.AppliedPrices
-            pSb.AppendFormat("Applied Price: {0} ({1})", appliedPrice.Name, appliedPrice.Code)
-            pSb.AppendLine()
+            priceText.AppendFormat("Applied Price: {0} ({1})", appliedPrice.Name, appliedPrice.Code)
+            priceText.AppendLine()
         Next appliedPrice
 
         For Each appliedDiscount As CartDiscountDto In _calculatedCart.AppliedDiscounts
-            aSb.AppendFormat("Applied Discount: {0} ({1})", appliedDiscount.Name, appliedDiscount.Code)
-            aSb.AppendLine()
+            discountText.AppendFormat("Applied Discount: {0} ({1})", appliedDiscount.Name, appliedDiscount.Code)
+            discountText.AppendLine()
         Next appliedDiscount
 
         For Each appliedCoupon As CartCouponDto In _calculatedCart.AppliedCoupons
-            cSb.AppendFormat("Applied Coupon: {0} ({1})", appliedCoupon.Name, appliedCoupon.Code)
-            cSb.AppendLine()
+            couponText.AppendFormat("Applied Coupon: {0} ({1})", appliedCoupon.Name, appliedCoupon.Code)
+            couponText.AppendLine()
         Next appliedCoupon
 
         ' Any non-zero amount is listed, negative ones included.
         If _calculatedCart.LoyaltyPointsAccrued <> 0 Then
-            lSb.AppendFormat("Will accrue {0} {1}", _calculatedCart.LoyaltyPointsAccrued, CustomerView.CurrentClient.CustomerLabels.LoyaltyPoints)
-            lSb.AppendLine()
+            loyaltyText.AppendFormat("Will accrue {0} {1}", _calculatedCart.LoyaltyPointsAccrued, CustomerView.CurrentClient.CustomerLabels.LoyaltyPoints)
+            loyaltyText.AppendLine()
         End If
 
         If _calculatedCart.LoyaltyPointsUsed <> 0 Then
-            lSb.AppendFormat("Will use {0} {1}", _calculatedCart.LoyaltyPointsUsed, CustomerView.CurrentClient.CustomerLabels.LoyaltyPoints)
-            lSb.AppendLine()
+            loyaltyText.AppendFormat("Will use {0} {1}", _calculatedCart.LoyaltyPointsUsed, CustomerView.CurrentClient.CustomerLabels.LoyaltyPoints)
+            loyaltyText.AppendLine()
         End If
 
         If _calculatedCart.LoyaltyCurrencyAccrued <> 0 Then
-            lSb.AppendFormat("Will accrue {0} {1}", _calculatedCart.LoyaltyCurrencyAccrued, CustomerView.CurrentClient.CustomerLabels.LoyaltyDollars)
-            lSb.AppendLine()
+            loyaltyText.AppendFormat("Will accrue {0} {1}", _calculatedCart.LoyaltyCurrencyAccrued, CustomerView.CurrentClient.CustomerLabels.LoyaltyDollars)
+            loyaltyText.AppendLine()
         End If
 
 
@@ -162,27 +162,27 @@ Public Class DiscountsForm
             Return
         End If
 
-        If cSb.Length = 0 Then
-            cSb.AppendLine("No coupons have been applied")
+        If couponText.Length = 0 Then
+            couponText.AppendLine("No coupons have been applied")
         End If
 
-        If aSb.Length = 0 Then
-            aSb.AppendLine("No discounts are available.")
+        If discountText.Length = 0 Then
+            discountText.AppendLine("No discounts are available.")
         End If
 
-        If pSb.Length = 0 Then
-            pSb.AppendLine("No sale prices are available.")
+        If priceText.Length = 0 Then
+            priceText.AppendLine("No sale prices are available.")
         End If
 
-        If lSb.Length = 0 Then
-            lSb.AppendLine("No loyalty accrual or usage.")
+        If loyaltyText.Length = 0 Then
+            loyaltyText.AppendLine("No loyalty accrual or usage.")
         End If
 
 
-        tbPricing.Text = pSb.ToString()
-        tbDiscount.Text = aSb.ToString()
-        tbLoyalty.Text = lSb.ToString()
-        tbAppliedCoupons.Text = cSb.ToString()
+        tbPricing.Text = priceText.ToString()
+        tbDiscount.Text = discountText.ToString()
+        tbLoyalty.Text = loyaltyText.ToString()
+        tbAppliedCoupons.Text = couponText.ToString()
 
     End Sub
 
@@ -211,10 +211,10 @@ Public Class DiscountsForm
     ''' </summary>
     Private Sub btnPreview_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPreview.Click
 
-        Using prev As New OrderPreviewForm
+        Using previewForm As New OrderPreviewForm
 
-            prev.Cart = Me._calculatedCart
-            prev.ShowDialog(Me)
+            previewForm.Cart = Me._calculatedCart
+            previewForm.ShowDialog(Me)
 
         End Using
 

@@ -231,14 +231,14 @@ Public Class EmailRegistration
         ' Confirmation is asked only when an existing non-empty address would be overwritten. On
         ' No, Save is re-enabled because btnSave_Click disabled it.
         If Not String.IsNullOrEmpty(_customer.EmailAddress) Then
-            Dim qru As DialogResult
-            qru = MessageBox.Show(Me, _
+            Dim answer As DialogResult
+            answer = MessageBox.Show(Me, _
                 "Are you sure you want to change this customers email address?", _
                 "lorlaVel POS Connector", _
                 MessageBoxButtons.YesNo, _
                 MessageBoxIcon.Question)
 
-            If qru = Windows.Forms.DialogResult.No Then
+            If answer = Windows.Forms.DialogResult.No Then
                 btnSave.Enabled = True
                 Return
             End If
@@ -426,9 +426,9 @@ Public Class EmailRegistration
         tracker.List = New List(Of SubscriberGroupWrapper)
 
 
-        For Each node As SubscriberGroupWrapper In GetCheckedListBoxItems.Invoke(clbGroups)
-            If Not IsGroupInMembershipList(node.Group, memberships) Then
-                tracker.List.Add(node)
+        For Each checkedGroup As SubscriberGroupWrapper In GetCheckedListBoxItems.Invoke(clbGroups)
+            If Not IsGroupInMembershipList(checkedGroup.Group, memberships) Then
+                tracker.List.Add(checkedGroup)
             End If
         Next
 
@@ -517,8 +517,8 @@ Public Class EmailRegistration
     End Sub
 
     Private Function IsGroupInMembershipList(ByVal group As SubscriberGroup, ByVal groupList As List(Of SubscriberGroupMembership))
-        For Each n In groupList
-            If group.Id = n.SubscriberGroupId Then
+        For Each membership In groupList
+            If group.Id = membership.SubscriberGroupId Then
                 Return True
             End If
         Next
@@ -699,8 +699,8 @@ Public Class EmailRegistration
         ' Capacity is preset to the number of checked items.
         Dim joins As New List(Of Integer)(GetCheckedListBoxItems.Invoke(clbGroups).Count)
 
-        For Each i As SubscriberGroupWrapper In GetCheckedListBoxItems.Invoke(clbGroups)
-            joins.Add(i.Group.Id)
+        For Each checkedGroup As SubscriberGroupWrapper In GetCheckedListBoxItems.Invoke(clbGroups)
+            joins.Add(checkedGroup.Group.Id)
         Next
 
         Return joins

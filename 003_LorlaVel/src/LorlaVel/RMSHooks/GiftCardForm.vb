@@ -30,7 +30,7 @@ Public Class GiftCardForm
     Public InTransaction As Boolean = False
     Public AuthCode As String
 
-    Private cardNum As Integer = 1
+    Private currentCard As Integer = 1
     Private cardCapture As String
     Private captureCard As Boolean = False
 
@@ -207,15 +207,15 @@ Public Class GiftCardForm
     ''' cardCapture without showing them, and Enter ends it; only the parsed card number is put in
     ''' the box.
     ''' </summary>
-    Private Sub GiftCardForm_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtCardNumber.KeyPress
+    Private Sub txtCardNumber_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtCardNumber.KeyPress
         If captureCard Then
             If e.KeyChar = ControlChars.Cr Then
                 ' Must be cleared before the text is set, so TextChanged sees capture is over and
                 ' can enable OK.
                 captureCard = False
 
-                Dim fc As FinancialCard = New FinancialCard(cardCapture)
-                txtCardNumber.Text = fc.CardNumber
+                Dim cardInfo As FinancialCard = New FinancialCard(cardCapture)
+                txtCardNumber.Text = cardInfo.CardNumber
                 Me.txtCardNumber.BackColor = SystemColors.Window
                 e.Handled = True
                 Me.AcceptButton = Me.btnOK
@@ -336,8 +336,8 @@ Public Class GiftCardForm
                 ' Within a transaction the dialog returns OK once CardCount cards have succeeded;
                 ' a failed card is tried again on the same slot.
                 If InTransaction Then
-                    cardNum += 1
-                    If cardNum > CardCount Then
+                    currentCard += 1
+                    If currentCard > CardCount Then
                         DialogResult = Windows.Forms.DialogResult.OK
                         Close()
                         Return
@@ -352,13 +352,13 @@ Public Class GiftCardForm
             ' The title shows the next slot, e.g. "(2 of 3)" after the first of three.
             Select Case Action
                 Case GiftCardFormAction.Activate
-                    lblTitle.Text = String.Format("Activate Gift Cards ({0} of {1})", cardNum, CardCount)
+                    lblTitle.Text = String.Format("Activate Gift Cards ({0} of {1})", currentCard, CardCount)
                 Case GiftCardFormAction.ReturnCard
-                    lblTitle.Text = String.Format("Return Gift Cards ({0} of {1})", cardNum, CardCount)
+                    lblTitle.Text = String.Format("Return Gift Cards ({0} of {1})", currentCard, CardCount)
                 Case GiftCardFormAction.Void
-                    lblTitle.Text = String.Format("Void Gift Cards ({0} of {1})", cardNum, CardCount)
+                    lblTitle.Text = String.Format("Void Gift Cards ({0} of {1})", currentCard, CardCount)
                 Case GiftCardFormAction.AddBalance
-                    lblTitle.Text = String.Format("Add Balance to cards ({0} of {1})", cardNum, CardCount)
+                    lblTitle.Text = String.Format("Add Balance to cards ({0} of {1})", currentCard, CardCount)
             End Select
 
             txtCardNumber.Focus()

@@ -125,16 +125,15 @@ Public Class RMSConfig
     ''' </summary>
     ''' <remarks></remarks>
     Private Sub InstallPOSStatusWindow()
-        Dim rmsStatusFile, rmsRegistryKey As String
+        Dim rmsStatusFile As String
         Dim rk As RegistryKey
 
         ' Resolved beside the assembly, like the button images.
         rmsStatusFile = Path.Combine(Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location), "Images\status.htm")
 
         'Set the registry
-        rmsRegistryKey = RmsAppUserHive
         ' Written under HKEY_LOCAL_MACHINE, so it applies machine-wide.
-        rk = Registry.LocalMachine.CreateSubKey(rmsRegistryKey)
+        rk = Registry.LocalMachine.CreateSubKey(RmsAppUserHive)
         rk.SetValue(RegKeyTransactionWebStatusFilename, rmsStatusFile)
         rk.Close()
     End Sub

@@ -193,11 +193,11 @@ Public Class ShipForm
     Private Sub btnEditLocation_Click(sender As System.Object, e As System.EventArgs) Handles btnEditLocation.Click
 
         If _shippingAddress Is Nothing Then Return
-        Dim wk As New EditLocation
-        wk.CustomerLocation = _shippingAddress
+        Dim editDialog As New EditLocation
+        editDialog.CustomerLocation = _shippingAddress
 
-        If wk.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
-            SaveLocation(wk.CustomerLocation)
+        If editDialog.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
+            SaveLocation(editDialog.CustomerLocation)
         End If
 
     End Sub
@@ -253,15 +253,15 @@ Public Class ShipForm
                 Return
             ElseIf response = Windows.Forms.DialogResult.Yes Then
                 ' The billing address becomes the one shipping address and is marked primary.
-                Dim c As Customer = TransInfo.LoadedCustomer
-                SaveLocation(New ShippingAddress With {.CustomerId = c.Id, .Address1 = c.Address1, .Address2 = c.Address2, .City = c.City,
-                                                       .State = c.State, .ZipCode = c.ZipCode, .ZipPlus4 = c.ZipPlus4, .IsPrimary = True})
+                Dim loadedCustomer As Customer = TransInfo.LoadedCustomer
+                SaveLocation(New ShippingAddress With {.CustomerId = loadedCustomer.Id, .Address1 = loadedCustomer.Address1, .Address2 = loadedCustomer.Address2, .City = loadedCustomer.City,
+                                                       .State = loadedCustomer.State, .ZipCode = loadedCustomer.ZipCode, .ZipPlus4 = loadedCustomer.ZipPlus4, .IsPrimary = True})
                 Return
             End If
 
         End If
 
-        Dim isPrimary As ShippingListItem = Nothing
+        Dim primaryItem As ShippingListItem = Nothing
         Dim currentSelected As ShippingListItem = Nothing
 
         cbShipLocations.BeginUpdate()
@@ -272,7 +272,7 @@ Public Class ShipForm
             cbShipLocations.Items.Add(item)
 
             If loc.IsPrimary Then
-                isPrimary = item
+                primaryItem = item
             End If
 
             ' An address chosen before the reload, such as one just added, is found again by Id.
@@ -291,8 +291,8 @@ Public Class ShipForm
             cbShipLocations.SelectedIndex = 0
         ElseIf currentSelected IsNot Nothing Then
             cbShipLocations.SelectedItem = currentSelected
-        ElseIf isPrimary IsNot Nothing Then
-            cbShipLocations.SelectedItem = isPrimary
+        ElseIf primaryItem IsNot Nothing Then
+            cbShipLocations.SelectedItem = primaryItem
         End If
 
 
@@ -310,10 +310,10 @@ Public Class ShipForm
     End Sub
 
     Private Sub btnAddLocation_Click(sender As Object, e As System.EventArgs) Handles btnAddLocation.Click
-        Dim wk As New EditLocation
-        wk.CustomerLocation = New ShippingAddress With {.CustomerId = TransInfo.LoadedCustomer.Id}
-        If wk.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
-            SaveLocation(wk.CustomerLocation)
+        Dim editDialog As New EditLocation
+        editDialog.CustomerLocation = New ShippingAddress With {.CustomerId = TransInfo.LoadedCustomer.Id}
+        If editDialog.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
+            SaveLocation(editDialog.CustomerLocation)
         End If
 
 
