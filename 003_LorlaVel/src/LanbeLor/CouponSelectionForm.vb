@@ -25,10 +25,10 @@ Public Class CouponSelectionForm
         ' Only active coupons are offered. BeginUpdate avoids a repaint for each added item.
         Dim coupons As ArrayList = GARLAVEX.RetailFramework.DB.DBEntityMapper.GetMapper(Of Coupon)().GetAll()
         lbCoupons.BeginUpdate()
-        Dim c As Coupon
-        For Each c In coupons
-            If c.IsActive Then
-                lbCoupons.Items.Add(c)
+        Dim availableCoupon As Coupon
+        For Each availableCoupon In coupons
+            If availableCoupon.IsActive Then
+                lbCoupons.Items.Add(availableCoupon)
             End If
         Next
         lbCoupons.EndUpdate()
@@ -92,12 +92,12 @@ Public Class CouponSelectionForm
     ''' </summary>
     Private Sub ApplyCoupon()
 
-        Dim cpn As Coupon = CType(lbCoupons.SelectedItem, Coupon)
-        If cpn Is Nothing Then Return
+        Dim selectedCoupon As Coupon = CType(lbCoupons.SelectedItem, Coupon)
+        If selectedCoupon Is Nothing Then Return
         Dim ordCoupon As OrderCoupon = CType(BusinessRegistry.Factory, VSFFactory).CreateEntity(Of OrderCoupon)()
-        ordCoupon.Name = cpn.Name
-        ordCoupon.GarlavexId = cpn.GarlavexId
-        ordCoupon.Code = cpn.Code
+        ordCoupon.Name = selectedCoupon.Name
+        ordCoupon.GarlavexId = selectedCoupon.GarlavexId
+        ordCoupon.Code = selectedCoupon.Code
         ordCoupon.Active = True
         lbApplied.Items.Add(ordCoupon)
         ' The buttons only need enabling when the list goes from empty to one item.

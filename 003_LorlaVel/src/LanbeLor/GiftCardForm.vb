@@ -220,7 +220,7 @@ Public Class GiftCardForm
 
     End Sub
 
-    Private Sub GiftCardForm_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtCardNumber.KeyPress
+    Private Sub txtCardNumber_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtCardNumber.KeyPress
         If captureCard Then
             ' The carriage return ends the swipe. The raw capture stays in cardCapture and is what
             ' btnOK_Click sends; the box only shows the parsed card number.

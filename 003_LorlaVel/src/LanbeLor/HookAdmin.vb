@@ -74,7 +74,7 @@ Namespace LanbeLor
 
         Public Overrides Function GetAdminContextMenu() As MenuItem
             Dim rmsMenu As MenuItem = New MenuItem("POS Enhancement Pack")
-            rmsMenu.MenuItems.Add(New MenuItem("Configure...", AddressOf OnClick))
+            rmsMenu.MenuItems.Add(New MenuItem("Configure...", AddressOf OnConfigureClick))
             rmsMenu.MenuItems.Add(New MenuItem("Configure Customer States...", AddressOf OnConfigureStatesClick))
             rmsMenu.MenuItems.Add(New MenuItem("Offline Mode...", AddressOf OnOfflineModeClick))
 
@@ -98,7 +98,7 @@ Namespace LanbeLor
 
         End Sub
 
-        Private Sub OnClick(ByVal sender As Object, ByVal args As EventArgs)
+        Private Sub OnConfigureClick(ByVal sender As Object, ByVal args As EventArgs)
             ' Open Connector configuration form.  
             Me.ShowConfigUI(Nothing)
         End Sub

@@ -151,7 +151,7 @@ Namespace LanbeLor
             pkg.ShippedDate = tranInfo.ShipDate
             pkg.ShippingTax = CDec(transactionLine.Tax)
 
-            Dim ShipMesg As New Text.StringBuilder
+            Dim packageTitle As New Text.StringBuilder
             Dim shipService As New Entities.ShippingService
             ' The service comes from the transaction's shipping settings, not from the line passed
             ' in.
@@ -184,13 +184,13 @@ Namespace LanbeLor
                 ' - Ground". An empty service name always gets the prefix unless the carrier name
                 ' is empty too.
                 If String.Compare(CarrierName, ServiceName.Substring(0, Math.Min(CarrierName.Length, ServiceName.Length))) <> 0 Then
-                    ShipMesg.AppendFormat("{0} - ", carrier.Name)
+                    packageTitle.AppendFormat("{0} - ", carrier.Name)
                 End If
             End If
-            ShipMesg.Append(shipService.Name)
+            packageTitle.Append(shipService.Name)
 
             pkg.ShippingService = shipService
-            pkg.Title = New GARLAVEX.RetailFramework.BusinessTypes.BusinessString(ShipMesg.ToString())
+            pkg.Title = New GARLAVEX.RetailFramework.BusinessTypes.BusinessString(packageTitle.ToString())
             ' Always package 1, matching the default given to order lines.
             pkg.PackageNumber = 1
             order.Packages.Add(pkg)
@@ -429,8 +429,8 @@ Namespace LanbeLor
         End Function
 
         Private Shared Sub LoadOrderLinesFromTransaction(ByVal order As GARLAVEX.RetailFramework.Entities.SalesOrder, ByVal transaction As Object)
-            Dim tmptrans As GARLAVEX.RetailFramework.Entities.POSTransaction = GetPOSTransactionInfo()
-            Dim foundLine As Boolean
+            Dim tranInfo As GARLAVEX.RetailFramework.Entities.POSTransaction = GetPOSTransactionInfo()
+            Dim recomputeDiscountSource As Boolean
             ' OrderDiscount restarts at zero on every build.
             order.OrderDiscount = CType(0.0, Decimal)
 
@@ -460,7 +460,7 @@ Namespace LanbeLor
                 Else
                     Dim tempOrderLine As GARLAVEX.RetailFramework.Entities.OrderLine = Nothing
 
-                    foundLine = True
+                    recomputeDiscountSource = True
 
                     'Currently the HookUtil.AddLineItem will create a transaction line entry
                     'for every value returned for a line (this means orderlines returned). We
@@ -471,14 +471,14 @@ Namespace LanbeLor
                         If CInt(tempOrderLine.ProductId) = entry.Item.ID Then
                             ' A cached line keeps its discount source only when product, price,
                             ' discount and full price all match and it was a TotalDiscount line
-                            ' still carrying PriceSource 16. Any other case sets foundLine so the
-                            ' source is recomputed below.
+                            ' still carrying PriceSource 16. Any other case leaves recomputeDiscountSource
+                            ' set, so the source is recomputed below.
                             If tempOrderLine.Price = New GARLAVEX.RetailFramework.BusinessTypes.BusinessMoney(CDec(entry.Price)) And _
                                     tempOrderLine.DiscountAmount = New GARLAVEX.RetailFramework.BusinessTypes.BusinessMoney(CDec(entry.Discount)) And _
                                     tempOrderLine.FullPrice = New GARLAVEX.RetailFramework.BusinessTypes.BusinessMoney(CDec(entry.FullPrice)) AndAlso _
                                     (tempOrderLine.DiscountSource = DiscountSource.TotalDiscount And entry.PriceSource = 16) Then
                                 'same orderline, keep its order level discount
-                                foundLine = False
+                                recomputeDiscountSource = False
                             End If
                         End If
                     Else
@@ -486,7 +486,7 @@ Namespace LanbeLor
                         ' so the next build for this transaction finds them again.
                         tempOrderLine = GARLAVEX.RetailFramework.Entities.BusinessRegistry.Factory.CreateEntity(Of GARLAVEX.RetailFramework.Entities.OrderLine)()
                         tempOrderLine.Key = CStr(entry.Key)
-                        tmptrans.OrderLines.Add(tempOrderLine)
+                        tranInfo.OrderLines.Add(tempOrderLine)
                     End If
 
                     Dim tempProduct As GARLAVEX.RetailFramework.Entities.Product = GARLAVEX.RetailFramework.Entities.BusinessRegistry.Factory.CreateEntity(Of GARLAVEX.RetailFramework.Entities.Product)()
@@ -526,7 +526,7 @@ Namespace LanbeLor
                             tempOrderLine.PriceLevel = 4
                     End Select
 
-                    If foundLine = True Then
+                    If recomputeDiscountSource = True Then
                         If entry.PriceSource <> 1 Then
                             tempOrderLine.DiscountSource = DiscountSource.ProductGroup
                         Else
@@ -544,17 +544,17 @@ Namespace LanbeLor
             Next
 
             'do the orderlines exist
-            For i As Integer = tmptrans.OrderLines.Count - 1 To 0 Step -1
-                Dim tmpOrderLine As GARLAVEX.RetailFramework.Entities.OrderLine = CType(tmptrans.OrderLines(i), GARLAVEX.RetailFramework.Entities.OrderLine)
+            For i As Integer = tranInfo.OrderLines.Count - 1 To 0 Step -1
+                Dim tmpOrderLine As GARLAVEX.RetailFramework.Entities.OrderLine = CType(tranInfo.OrderLines(i), GARLAVEX.RetailFramework.Entities.OrderLine)
 
                 Dim entry As Object = FindTransactionEntryByKey(transaction, tmpOrderLine.Key)
                 If entry Is Nothing Then
-                    tmptrans.OrderLines.RemoveAt(i)
+                    tranInfo.OrderLines.RemoveAt(i)
                 End If
             Next
 
             'copy orderlines from posTransactionInfo to sales order
-            order.OrderLines = tmptrans.OrderLines
+            order.OrderLines = tranInfo.OrderLines
         End Sub
 
         Private Shared Function FindItemRecord(ByVal itemRecords As List(Of TransactionItemRecord), ByVal lookupCode As String, ByVal source As DiscountSource) As Object
@@ -622,18 +622,18 @@ Namespace LanbeLor
             Dim itemRecords As List(Of TransactionItemRecord) = SetupItemRecords(posTransactionInfo.OrderLines, order.OrderLines)
 
             For i As Integer = 0 To order.OrderLines.Count - 1
-                Dim cline As OrderLine = order.OrderLines(i)
+                Dim centralLine As OrderLine = order.OrderLines(i)
                 ' A central line with PriceLevel 0 claims one whole cached line only when
                 ' DiscountSource is 1, the product matches and the quantities are equal. It is
                 ' then zeroed so it is never appended.
-                If cline.PriceLevel = 0 Then
+                If centralLine.PriceLevel = 0 Then
                     For j As Integer = 0 To posTransactionInfo.OrderLines.Count - 1
                         If bought(j) <= 0 Then
                             Dim rmsLine As OrderLine = posTransactionInfo.OrderLines.Item(j)
-                            If rmsLine.DiscountSource = 1 And rmsLine.ProductId = cline.ProductId And _
-                                rmsLine.QuantityOrdered = cline.QuantityOrdered Then
-                                bought(j) = CInt(cline.QuantityOrdered)
-                                cline.QuantityOrdered = 0
+                            If rmsLine.DiscountSource = 1 And rmsLine.ProductId = centralLine.ProductId And _
+                                rmsLine.QuantityOrdered = centralLine.QuantityOrdered Then
+                                bought(j) = CInt(centralLine.QuantityOrdered)
+                                centralLine.QuantityOrdered = 0
                                 Exit For
                             End If
                         End If
@@ -643,7 +643,7 @@ Namespace LanbeLor
                         Dim rmsLine As OrderLine = posTransactionInfo.OrderLines.Item(j)
 
                         ' Skip if ProductIDs are not equal
-                        If rmsLine.ProductId <> cline.ProductId Then
+                        If rmsLine.ProductId <> centralLine.ProductId Then
                             Continue For
                         End If
 
@@ -659,21 +659,21 @@ Namespace LanbeLor
                         End If
 
                         ' New lines has less quantity than pushed lines on RMS side and all other values are the same
-                        If rmsLine.FullPrice = cline.FullPrice And rmsLine.DiscountAmount = cline.DiscountAmount Then
-                            Dim nstock As Integer = CInt(rmsLine.QuantityOrdered) - bought(j)
+                        If rmsLine.FullPrice = centralLine.FullPrice And rmsLine.DiscountAmount = centralLine.DiscountAmount Then
+                            Dim unclaimedQuantity As Integer = CInt(rmsLine.QuantityOrdered) - bought(j)
 
-                            If CInt(cline.QuantityOrdered) <= nstock Then
-                                bought(j) += CInt(cline.QuantityOrdered)
-                                cline.QuantityOrdered = 0
+                            If CInt(centralLine.QuantityOrdered) <= unclaimedQuantity Then
+                                bought(j) += CInt(centralLine.QuantityOrdered)
+                                centralLine.QuantityOrdered = 0
                                 rmsLine.QuantityOrdered = CSng(bought(j))
                                 Exit For
                             Else
-                                bought(j) += nstock
-                                cline.QuantityOrdered -= New BusinessQuantity(nstock)
+                                bought(j) += unclaimedQuantity
+                                centralLine.QuantityOrdered -= New BusinessQuantity(unclaimedQuantity)
                             End If
                         End If
                     Next
-                    If cline.QuantityOrdered = 0 Then
+                    If centralLine.QuantityOrdered = 0 Then
                         Continue For
                     End If
 
@@ -684,7 +684,7 @@ Namespace LanbeLor
                         Dim rmsLine As OrderLine = posTransactionInfo.OrderLines.Item(j)
 
                         ' Skip if ProductIDs are not equal
-                        If rmsLine.ProductId <> cline.ProductId Then
+                        If rmsLine.ProductId <> centralLine.ProductId Then
                             Continue For
                         End If
 
@@ -694,41 +694,41 @@ Namespace LanbeLor
 
                         If bought(j) <> CInt(rmsLine.QuantityOrdered) Then
                             ' New line has less quantity than pushed line on RMS side
-                            Dim nstock As Object = CInt(rmsLine.QuantityOrdered) - bought(j)
-                            If CInt(cline.QuantityOrdered) <= nstock Then
-                                bought(j) += CInt(cline.QuantityOrdered)
-                                cline.QuantityOrdered = 0
+                            Dim unclaimedQuantity As Object = CInt(rmsLine.QuantityOrdered) - bought(j)
+                            If CInt(centralLine.QuantityOrdered) <= unclaimedQuantity Then
+                                bought(j) += CInt(centralLine.QuantityOrdered)
+                                centralLine.QuantityOrdered = 0
                                 rmsLine.QuantityOrdered = CSng(bought(j))
                             Else
-                                bought(j) += nstock
-                                cline.QuantityOrdered -= nstock
+                                bought(j) += unclaimedQuantity
+                                centralLine.QuantityOrdered -= unclaimedQuantity
                             End If
 
                             ' Update rms line with data from new line
-                            rmsLine.FullPrice = cline.FullPrice
-                            rmsLine.Price = cline.Price
-                            rmsLine.DiscountAmount = cline.DiscountAmount
-                            rmsLine.DiscountReasonId = cline.DiscountReasonId
-                            rmsLine.DiscountRuleId = cline.DiscountRuleId
+                            rmsLine.FullPrice = centralLine.FullPrice
+                            rmsLine.Price = centralLine.Price
+                            rmsLine.DiscountAmount = centralLine.DiscountAmount
+                            rmsLine.DiscountReasonId = centralLine.DiscountReasonId
+                            rmsLine.DiscountRuleId = centralLine.DiscountRuleId
                             If rmsLine.DiscountAmount > 0D Then
                                 rmsLine.DiscountSource = DiscountSource.TotalDiscount
                             Else
                                 rmsLine.DiscountSource = DiscountSource.None
                             End If
 
-                            If cline.QuantityOrdered = 0 Then Exit For
+                            If centralLine.QuantityOrdered = 0 Then Exit For
                         End If
                     Next
 
                     ' Quantity still left after both passes becomes a new cached line. It has no
                     ' Key, so SalesOrderToTransaction will add it to the till.
-                    If cline.QuantityOrdered > 0 Then
-                        If cline.DiscountAmount > 0D Then
-                            cline.DiscountSource = DiscountSource.TotalDiscount
+                    If centralLine.QuantityOrdered > 0 Then
+                        If centralLine.DiscountAmount > 0D Then
+                            centralLine.DiscountSource = DiscountSource.TotalDiscount
                         Else
-                            cline.DiscountSource = DiscountSource.None
+                            centralLine.DiscountSource = DiscountSource.None
                         End If
-                        posTransactionInfo.OrderLines.Add(cline)
+                        posTransactionInfo.OrderLines.Add(centralLine)
                         ' bought keeps one slot per cached line, the appended one included.
                         ReDim Preserve bought(posTransactionInfo.OrderLines.Count)
                     End If
@@ -888,19 +888,19 @@ Namespace LanbeLor
         End Sub
 
         Private Shared Sub UpdateOrderLevelDiscounts(ByVal session As Object, ByVal transaction As Object, ByVal info As OrderInfo)
-            Dim numUnmatchedProductDiscounts As Integer = 0
+            Dim numProductDiscounts As Integer = 0
             ' Discounts with an empty type count as product discounts, and only positive amounts
             ' are counted.
             For Each discount As OrderDiscount In info.Discounts
                 If BusinessString.IsNullOrEmpty(discount.DiscountType) Or CStr(discount.DiscountType) = "Product" Then
                     'order discount for this product
                     If discount.Discount > 0 Then
-                        numUnmatchedProductDiscounts += 1
+                        numProductDiscounts += 1
                     End If
                 End If
             Next
 
-            Dim numMatchedDiscounts As Integer = 0
+            Dim numOrderDiscountEntries As Integer = 0
             ' Every existing ORDERDISCOUNT entry is cleared first, so discounts dropped by central
             ' leave nothing behind. This `=` comparison is case-sensitive, unlike the
             ' OrdinalIgnoreCase compares elsewhere.
@@ -909,14 +909,14 @@ Namespace LanbeLor
                     entry.SetPrice(0)
                     entry.DiscountReasonCode = Nothing
                     entry.PriceSource = 1
-                    numMatchedDiscounts += 1
+                    numOrderDiscountEntries += 1
                 End If
             Next
 
             ' Only the shortfall is added. Example: 3 product discounts and 1 existing
             ' ORDERDISCOUNT entry add 2 entries. Surplus entries are never removed; they stay at
             ' price zero from the loop above.
-            If numUnmatchedProductDiscounts > numMatchedDiscounts Then
+            If numProductDiscounts > numOrderDiscountEntries Then
                 Dim orderDiscountProduct As GARLAVEX.RetailFramework.Entities.Product
                 orderDiscountProduct = GARLAVEX.RetailFramework.Entities.BusinessRegistry.Factory.LoadByDomainId(Of GARLAVEX.RetailFramework.Entities.Product)(New GARLAVEX.RetailFramework.BusinessTypes.BusinessString(OrderDiscountLookupCode))
                 If orderDiscountProduct Is Nothing Then
@@ -926,19 +926,19 @@ Namespace LanbeLor
                     Exit Sub
                 End If
 
-                For i As Integer = numMatchedDiscounts + 1 To numUnmatchedProductDiscounts
+                For i As Integer = numOrderDiscountEntries + 1 To numProductDiscounts
                     Dim itemID As Integer = orderDiscountProduct.Id
                     Dim itemLookupCode As String = orderDiscountProduct.LookupCode
                     Dim itemQuantity As Double = 1
                     Dim itemPrice As Decimal = 0
-                    Dim ent As Object = transaction.Entries.Add(itemID, itemLookupCode, itemQuantity, 0, True, itemPrice)
+                    transaction.Entries.Add(itemID, itemLookupCode, itemQuantity, 0, True, itemPrice)
                 Next
             End If
 
-            ' ii is a 1-based entry index shared across all discounts. The nth qualifying discount
-            ' is written to the nth ORDERDISCOUNT entry in till order. Advancing ii first keeps
+            ' entryIndex is 1-based and shared across all discounts. The nth qualifying discount
+            ' is written to the nth ORDERDISCOUNT entry in till order. Advancing entryIndex first keeps
             ' one entry from taking two discounts.
-            Dim ii As Integer = 0
+            Dim entryIndex As Integer = 0
             For Each orderDisc As OrderDiscount In info.Discounts
                 If Not BusinessString.IsNullOrEmpty(orderDisc.DiscountType) And Not CStr(orderDisc.DiscountType) = "Product" Then
                     Continue For
@@ -947,15 +947,15 @@ Namespace LanbeLor
                     Continue For
                 End If
 
-                ii += 1
+                entryIndex += 1
                 Dim entry As Object = Nothing
-                Do While ii <= transaction.Entries.Count
-                    If transaction.Entries(ii).Item.ItemLookupCode = OrderDiscountLookupCode Then
-                        entry = transaction.Entries(ii)
+                Do While entryIndex <= transaction.Entries.Count
+                    If transaction.Entries(entryIndex).Item.ItemLookupCode = OrderDiscountLookupCode Then
+                        entry = transaction.Entries(entryIndex)
                         Exit Do
                     End If
 
-                    ii += 1
+                    entryIndex += 1
                 Loop
 
                 ' The discount is stored as a negative price. Example: 5.00 becomes -5.00, and

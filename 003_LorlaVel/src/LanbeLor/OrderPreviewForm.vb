@@ -47,23 +47,22 @@ Public Class OrderPreviewForm
                     hasDiscount = True
                     entryFont = _boldFont
                 End If
-                Dim L1 As String = ""
-                Dim ol As OrderLine = li
+                Dim descriptionText As String = ""
                 Dim rc As ReasonCode
 
                 If hasDiscount Then
-                    If Not BusinessTypes.BusinessType.IsNull(ol.DiscountReasonId) Then
+                    If Not BusinessTypes.BusinessType.IsNull(li.DiscountReasonId) Then
                         ' If the id is null or nothing loads, the row keeps one line and normal
                         ' height but stays bold.
-                        rc = CType(BusinessRegistry.Factory, VSFFactory).Load(Of ReasonCode)(ol.DiscountReasonId)
+                        rc = CType(BusinessRegistry.Factory, VSFFactory).Load(Of ReasonCode)(li.DiscountReasonId)
                         If rc IsNot Nothing Then
-                            L1 = String.Format(ControlChars.Lf & "Discount Code: {0}", rc.Code)
+                            descriptionText = String.Format(ControlChars.Lf & "Discount Code: {0}", rc.Code)
                             ' Doubles the row height to fit the second line started by the line
                             ' feed; the wrap mode set below breaks it there.
                             lbEntry.Rows(rowIndex).Height = lbEntry.Rows(rowIndex).Height * 2
                         End If
                     End If
-                    lbEntry.Rows(rowIndex).Cells("Description").Value = (li.Description.ToString & L1)
+                    lbEntry.Rows(rowIndex).Cells("Description").Value = (li.Description.ToString & descriptionText)
                     lbEntry.Rows(rowIndex).Cells("Description").Style.WrapMode = DataGridViewTriState.True
                     lbEntry.Rows(rowIndex).Cells("Description").Style.Alignment = DataGridViewContentAlignment.TopLeft
                 Else
@@ -146,7 +145,7 @@ Public Class OrderPreviewForm
                     lbEntry.Rows(rowIndex).Cells("ExtendedPrice").Style.Alignment = DataGridViewContentAlignment.TopRight
                     lbEntry.Rows(rowIndex).Cells("ExtendedPrice").Style.Format = "C"
 
-                    lbEntry.Rows(rowIndex).Cells("Tax").Value = CBool(False)
+                    lbEntry.Rows(rowIndex).Cells("Tax").Value = False
                     lbEntry.Rows(rowIndex).Cells("Tax").Style.Font = odFont
                     lbEntry.Rows(rowIndex).Cells("Tax").Style.Alignment = DataGridViewContentAlignment.TopCenter
                     lbEntry.Rows(rowIndex).Cells("Tax").Style.Format = "C"

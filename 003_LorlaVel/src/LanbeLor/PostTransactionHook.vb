@@ -27,7 +27,7 @@ Namespace LanbeLor
         ''' hook never halts the sale.
         ''' </summary>
         Public Function Process(ByVal session As Object) As Boolean
-            Dim processTime As DateTime = DateTime.Now
+            Dim startTime As DateTime = DateTime.Now
 
             Try
                 Dim varNumber As Integer
@@ -75,7 +75,7 @@ Namespace LanbeLor
                 MsgBox(ex.Message, MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "Load Customer Error")
             End Try
 
-            HookUtils.LogProcessTime("PostTransactionHook", processTime)
+            HookUtils.LogProcessTime("PostTransactionHook", startTime)
 
             Return True
         End Function

@@ -24,7 +24,7 @@ Namespace LanbeLor
         ''' <param name="session">current register session</param>
         ''' <returns>False will halt further progress</returns>
         Public Function Process(ByVal session As Object) As Boolean
-            Dim processTime As DateTime = DateTime.Now
+            Dim startTime As DateTime = DateTime.Now
             Try
                 'If pos transaction, save EVT ids
                 If Not session.Transaction Is Nothing AndAlso session.Transaction.TransactionType = 1 AndAlso CInt(session.Transaction.TransactionNumber) <> 0 Then
@@ -74,7 +74,7 @@ Namespace LanbeLor
             ' sale's info.
             HookUtils.ClearPOSTransInfo()
 
-            HookUtils.LogProcessTime("PrintReceiptHook", processTime)
+            HookUtils.LogProcessTime("PrintReceiptHook", startTime)
             Return True
         End Function
 

@@ -109,17 +109,17 @@ Public Class RMSConfig
     End Sub
 
     Private Sub RMSConfig_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim regKey As Object
+        Dim savedHooks As Object
         ' A registry failure is reported and the form opens with OK disabled, since InstalledHooks
         ' may not hold the saved choice and OK would save it and remove the module buttons.
         Try
             Dim reg As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(RegKeySettings)
-            regKey = reg.GetValue(RegValueHooks)
+            savedHooks = reg.GetValue(RegValueHooks)
             ' When no Hooks value has been saved yet, every module starts selected. The sum relies
             ' on each HookList member being a distinct bit. A saved value replaces this default,
             ' including a saved 0.
             InstalledHooks = HookList.Director + HookList.Discounting + HookList.CustomerView + HookList.GiftCards + HookList.Shipping
-            If reg.GetValue(RegValueHooks) IsNot Nothing Then InstalledHooks = CType(regKey, HookList)
+            If reg.GetValue(RegValueHooks) IsNot Nothing Then InstalledHooks = CType(savedHooks, HookList)
             reg.Close()
 
             If (InstalledHooks And HookList.Director) = HookList.Director Then

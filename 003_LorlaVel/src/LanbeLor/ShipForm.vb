@@ -92,7 +92,6 @@ Public Class ShipForm
 
     Private Sub lbShipService_MeasureItem(sender As Object, e As System.Windows.Forms.MeasureItemEventArgs) Handles lbShipService.MeasureItem
 
-        Dim lb As ListBox = DirectCast(sender, ListBox)
         e.ItemHeight = 50
 
     End Sub
@@ -215,9 +214,7 @@ Public Class ShipForm
             ' This method runs on the worker thread, so the combo's selection is read through
             ' Invoke on the UI thread.
             Dim del As SelectedItemDelegate = AddressOf SelectedItem
-            Dim obj = _
-                Me.Invoke(del, New Object() {Me.cbShipLocations})
-            Me.Order.Receiver.Address = DirectCast(obj, ShippingListItem).Item
+            Me.Order.Receiver.Address = DirectCast(Me.Invoke(del, New Object() {Me.cbShipLocations}), ShippingListItem).Item
 
 
             Dim shipOptionResult As CShipOptionsOut _
@@ -290,8 +287,7 @@ Public Class ShipForm
                     ' Only services that also exist in the local ShippingService table are listed.
                     ' Any unknown service shows lblStatusMessage instead.
                     If svcEntity IsNot Nothing Then 'make sure we have it on our end before allowing it.
-                        Dim myShipOptions As CShipOptions = DirectCast(shipService, CShipOptions)
-                        lbShipService.Items.Add(myShipOptions)
+                        lbShipService.Items.Add(shipService)
                     Else
                         lblStatusMessage.Visible = True
                     End If
@@ -386,14 +382,14 @@ Public Class ShipForm
 
     Private Sub btnEditLocation_Click(sender As System.Object, e As System.EventArgs) Handles btnEditLocation.Click
 
-        Dim wk As GARLAVEX.Controls.EditLocation = New GARLAVEX.Controls.EditLocation
+        Dim editDialog As GARLAVEX.Controls.EditLocation = New GARLAVEX.Controls.EditLocation
         Dim selindex As Object
         selindex = Me.cbShipLocations.SelectedIndex
 
-        wk.CustomerLocation = DirectCast(DirectCast(cbShipLocations.SelectedItem, ShippingListItem).Item, Location)
+        editDialog.CustomerLocation = DirectCast(DirectCast(cbShipLocations.SelectedItem, ShippingListItem).Item, Location)
 
-        If wk.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
-            Dim loc As Location = wk.CustomerLocation
+        If editDialog.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
+            Dim loc As Location = editDialog.CustomerLocation
             Dim sync As New EntitySyncService
             sync.Export(loc)
 
@@ -516,7 +512,7 @@ Public Class ShipForm
             ' DropDownList allows only listed items, so any selection is always a CustomCodeItem.
             cCombo.DropDownStyle = ComboBoxStyle.DropDownList
 
-            Dim codeItems As ArrayList = CType(BusinessRegistry.Factory.CreateEntity(Of CustomCodeItem)(), CustomCodeItem).EntityMapper.Search("CodeId", CInt(CustomCode.Id))
+            Dim codeItems As ArrayList = BusinessRegistry.Factory.CreateEntity(Of CustomCodeItem)().EntityMapper.Search("CodeId", CInt(CustomCode.Id))
             Dim defaultItem As CustomCodeItem = Nothing
             Dim entity As CustomCodeItem
             ' Optional codes get a leading "<None>" entry with an empty value. Required codes have
@@ -530,7 +526,7 @@ Public Class ShipForm
             For Each entity In codeItems
                 ' If several items are flagged Default, the last one wins.
                 If entity.Default Then
-                    defaultItem = CType(entity, CustomCodeItem)
+                    defaultItem = entity
                 End If
                 cCombo.Items.Add(entity)
             Next
@@ -612,12 +608,11 @@ Public Class ShipForm
         End If
 
         If e.Locations.Count = 0 Then
-            ' OkCancel (1) plus AbortRetryIgnore (2) gives 3, the YesNoCancel style, so the answer
-            ' is Yes, No or Cancel. No falls through and loads the empty list.
+            ' The answer is Yes, No or Cancel. No falls through and loads the empty list.
             Dim response As MsgBoxResult = _
                 MsgBox(
                     "There are no shipping addresses for this customer.  Do you want to add the billing address as a shipping address?" _
-                    , CType(MsgBoxStyle.OkCancel + MsgBoxStyle.AbortRetryIgnore + MsgBoxStyle.Question, MsgBoxStyle) _
+                    , CType(MsgBoxStyle.YesNoCancel + MsgBoxStyle.Question, MsgBoxStyle) _
                     , "GARLAVEXRetail Shipping")
 
             If response = MsgBoxResult.Cancel Then
@@ -635,17 +630,17 @@ Public Class ShipForm
                 End If
 
                 ' The billing address becomes the one shipping location and is marked primary.
-                Dim l As New Location(Customer.Id, Customer.Address)
+                Dim billingLocation As New Location(Customer.Id, Customer.Address)
 
-                l.Name = Customer.Name
-                l.Phone = Customer.Phone
-                l.Fax = Customer.Fax
-                l.EMail = Customer.EMail
-                l.IsPrimary = True
+                billingLocation.Name = Customer.Name
+                billingLocation.Phone = Customer.Phone
+                billingLocation.Fax = Customer.Fax
+                billingLocation.EMail = Customer.EMail
+                billingLocation.IsPrimary = True
 
-                es.Export(l)
+                es.Export(billingLocation)
 
-                Dim item As New ShippingListItem(l)
+                Dim item As New ShippingListItem(billingLocation)
                 cbShipLocations.Items.Add(item)
                 cbShipLocations.SelectedIndex = 0
 
@@ -656,7 +651,7 @@ Public Class ShipForm
 
         End If
 
-        Dim isPrimary As ShippingListItem = Nothing
+        Dim primaryItem As ShippingListItem = Nothing
         Dim currentSelected As ShippingListItem = Nothing
 
         cbShipLocations.BeginUpdate()
@@ -667,7 +662,7 @@ Public Class ShipForm
             cbShipLocations.Items.Add(item)
 
             If loc.IsPrimary Then
-                isPrimary = item
+                primaryItem = item
             End If
 
             ' A location chosen before the reload, such as one just added, is found again by
@@ -687,8 +682,8 @@ Public Class ShipForm
             cbShipLocations.SelectedIndex = 0
         ElseIf currentSelected IsNot Nothing Then
             cbShipLocations.SelectedItem = currentSelected
-        ElseIf isPrimary IsNot Nothing Then
-            cbShipLocations.SelectedItem = isPrimary
+        ElseIf primaryItem IsNot Nothing Then
+            cbShipLocations.SelectedItem = primaryItem
         End If
 
 
@@ -755,15 +750,15 @@ Public Class ShipForm
     End Sub
 
     Private Sub btnAddLocation_Click(sender As Object, e As System.EventArgs) Handles btnAddLocation.Click
-        Dim wk As GARLAVEX.Controls.EditLocation = New GARLAVEX.Controls.EditLocation
-        wk.CustomerLocation = BusinessRegistry.Factory.CreateEntity(Of Location)()
-        wk.CustomerLocation.PartyId = Customer.Id
-        If wk.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
+        Dim editDialog As GARLAVEX.Controls.EditLocation = New GARLAVEX.Controls.EditLocation
+        editDialog.CustomerLocation = BusinessRegistry.Factory.CreateEntity(Of Location)()
+        editDialog.CustomerLocation.PartyId = Customer.Id
+        If editDialog.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
             Dim sync As New EntitySyncService
-            sync.Export(wk.CustomerLocation)
+            sync.Export(editDialog.CustomerLocation)
 
             ' Stored so GetLocationsCompleted reselects the new location after the reload.
-            _shippingLocation = wk.CustomerLocation
+            _shippingLocation = editDialog.CustomerLocation
 
             RequestLocations()
         End If

@@ -65,7 +65,7 @@ Public Class ShipServiceListBox
             Dim myShipOptions As CShipOptions = CType(myListBox.Items(e.Index), CShipOptions)
 
 
-            'Gradient to indicate a selected row
+            ' A gradient for an unselected row; a selected row gets a flat pale yellow fill.
             Dim myBackColor As Color = Drawing.Color.Beige
             myBackColor2 = Drawing.Color.LightGray
 
@@ -89,14 +89,14 @@ Public Class ShipServiceListBox
                 mySize = e.Graphics.MeasureString(myShipOptions.Service, serviceFont)
                 e.Graphics.DrawString(myShipOptions.Service, serviceFont, myForeBrush, myBounds.Left, myBounds.Bottom - mySize.Height)
 
-                Dim mySecondBrush As System.Drawing.SizeF
-                mySecondBrush = e.Graphics.MeasureString(myShipOptions.Carrier, carrierFont)
+                Dim carrierTextSize As System.Drawing.SizeF
+                carrierTextSize = e.Graphics.MeasureString(myShipOptions.Carrier, carrierFont)
 
                 e.Graphics.DrawString(myShipOptions.Carrier, _
                                       carrierFont, _
                                       myForeBrush, _
                                       myBounds.Left, _
-                                      myBounds.Bottom - (mySize.Height + mySecondBrush.Height))
+                                      myBounds.Bottom - (mySize.Height + carrierTextSize.Height))
 
             End Using
         End If

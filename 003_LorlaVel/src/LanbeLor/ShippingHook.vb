@@ -7,13 +7,13 @@ Namespace LanbeLor
     ''' Only a SyncId of exactly 1 counts as enabled. Any other value, including 0, returns False.
     ''' </summary>
     Private Function IsHQEnabled() As Boolean
-      Dim value As Integer
+      Dim syncId As Integer
       Using dbAccess As New DB.DataAccess
         Dim paramHQEnabled As Data.Common.DbParameter = DB.DataAccess.CreateOutParameter("@1", Data.SqlDbType.Int)
         dbAccess.Execute("select @1=SyncId from Configuration", New Data.Common.DbParameter() {paramHQEnabled})
-        value = paramHQEnabled.Value
+        syncId = paramHQEnabled.Value
       End Using
-      Return value = 1
+      Return syncId = 1
     End Function
 
     ''' <summary>

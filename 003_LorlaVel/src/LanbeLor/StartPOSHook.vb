@@ -20,7 +20,7 @@ Public Class StartPOSHook
             ' Enable XP Styles (if no manifest)
             Application.EnableVisualStyles()
 
-            ' Use GDI+ for text rendering
+            ' Use GDI (TextRenderer) for text rendering
             Application.SetCompatibleTextRenderingDefault(False)
 
             Dim device As SiteDevice = DB.EntityContext(Of SiteDevice).LoadByExternalId("ExternalId", CInt(session.Register.ID))

@@ -32,7 +32,7 @@ Public Class SubmitOrderAsync
         InitializeComponent()
     End Sub
 
-    Private Sub ShipCompliance_Shown(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Shown
+    Private Sub SubmitOrderAsync_Shown(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Shown
         ' Started on Shown rather than Load so the dialog is on screen before progress is
         ' reported.
         bwCompliance.RunWorkerAsync()
@@ -124,7 +124,7 @@ Public Class SubmitOrderAsync
         End With
     End Sub
 
-    Private Sub ShipCompliance_Load(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Load
+    Private Sub SubmitOrderAsync_Load(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Load
         If Not CheckCompliance Then
             Me.lblProgress2.Visible = False
         End If

@@ -180,12 +180,12 @@ Namespace LanbeLor
 
       ' Apply order tax group
       Dim bItemTaxableOrg As Boolean = transaction.Taxable
-      Dim shipTaxOrg As Object = Nothing
-      ' shipTaxOrg stays Nothing when the group is not among the transaction's item taxes. Items
+      Dim destinationTax As Object = Nothing
+      ' destinationTax stays Nothing when the group is not among the transaction's item taxes. Items
       ' then keep their own tax, and the shipping line is not taxable.
       For Each tax In transaction.ItemTaxes
         If tax.Id = CInt(newTaxGroup.Id) Then
-          shipTaxOrg = tax
+          destinationTax = tax
           Exit For
         End If
       Next
@@ -199,8 +199,8 @@ Namespace LanbeLor
 
         Else
           ' Non-taxable items keep their current tax.
-          If itm.Taxable And (Not shipTaxOrg Is Nothing) Then
-            itm.SetItemTax(shipTaxOrg)
+          If itm.Taxable And (Not destinationTax Is Nothing) Then
+            itm.SetItemTax(destinationTax)
           End If
         End If
       Next
@@ -209,8 +209,8 @@ Namespace LanbeLor
 
       ' Create a product entry for shipping
       Dim svcEntry As Object = transaction.Entries.Add(0, "EVTSHIPSERVICE", 1, 0, True, shipOption.Charge)
-      If Not (shipTaxOrg Is Nothing) Then
-        svcEntry.SetItemTax(shipTaxOrg)
+      If Not (destinationTax Is Nothing) Then
+        svcEntry.SetItemTax(destinationTax)
         ' The shipping line is taxed only when the destination tax matched and
         ' shipOption.TaxShipping is set.
         svcEntry.SetTaxable(shipOption.TaxShipping)
