@@ -1,5 +1,5 @@
 ' Stand-in for the session object of the RMS Store Operations POS, written for this repository: only
-' the members that the hooks (LorlaVelRMSComHooks/003) use, late-bound, with the behaviour they rely on.
+' the members that the hooks use, late-bound, with the behaviour they rely on.
 Imports LorlaVel.VSFramework.Entities
 Imports LorlaVel.VSFramework.Mapper
 
