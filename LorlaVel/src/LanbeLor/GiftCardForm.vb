@@ -20,7 +20,7 @@ Public Class GiftCardForm
     Public RegisterId As Integer = 0
     Public InTransaction As Boolean = False
     Public AuthCode As String
-    Private cardNum As Integer = 1
+    Private currentCard As Integer = 1
     Private cardCapture As String
     Private captureCard As Boolean = False
 
@@ -369,11 +369,11 @@ Public Class GiftCardForm
                 Else
                     MessageBox.Show(result.Message, "Gift Card Result", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End If
-                ' cardNum counts only successful cards. A failed card is retried on the same slot,
+                ' currentCard counts only successful cards. A failed card is retried on the same slot,
                 ' and the dialog returns OK once CardCount cards have succeeded.
                 If InTransaction Then
-                    cardNum += 1
-                    If cardNum > CardCount Then
+                    currentCard += 1
+                    If currentCard > CardCount Then
                         DialogResult = Windows.Forms.DialogResult.OK
                         Close()
                         Return
@@ -389,13 +389,13 @@ Public Class GiftCardForm
             ' of three.
             Select Case Action
                 Case GiftCardFormAction.Activate
-                    lblTitle.Text = String.Format("Activate Gift Cards ({0} of {1})", cardNum, CardCount)
+                    lblTitle.Text = String.Format("Activate Gift Cards ({0} of {1})", currentCard, CardCount)
                 Case GiftCardFormAction.ReturnCard
-                    lblTitle.Text = String.Format("Return Gift Cards ({0} of {1})", cardNum, CardCount)
+                    lblTitle.Text = String.Format("Return Gift Cards ({0} of {1})", currentCard, CardCount)
                 Case GiftCardFormAction.Void
-                    lblTitle.Text = String.Format("Void Gift Cards ({0} of {1})", cardNum, CardCount)
+                    lblTitle.Text = String.Format("Void Gift Cards ({0} of {1})", currentCard, CardCount)
                 Case GiftCardFormAction.AddBalance
-                    lblTitle.Text = String.Format("Add Balance to cards ({0} of {1})", cardNum, CardCount)
+                    lblTitle.Text = String.Format("Add Balance to cards ({0} of {1})", currentCard, CardCount)
             End Select
 
             txtCardNumber.Focus()
